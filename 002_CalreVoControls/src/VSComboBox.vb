@@ -20,6 +20,44 @@ Public Class VSComboBox
 
     End Sub
 
+    Private Sub InitializeProperties()
+        Me.SetStyle(ControlStyles.ResizeRedraw Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer, True)
+        _ColorMan = New VSColorManager
+        _LabelFont = Me.Font
+        _LabelAlignment = StringAlignment.Near
+        _LabelFormat = New StringFormat
+        _LabelFormat.LineAlignment = StringAlignment.Center
+        _LabelFormat.Trimming = StringTrimming.EllipsisCharacter
+        _LabelFormat.FormatFlags = StringFormatFlags.NoWrap
+        _LineColor = SystemColors.Window
+        _BoxRoBackColor = Color.LemonChiffon
+        _BoxRoForeColor = Color.Black
+        BoxBackColor = SystemColors.Window
+        BoxForeColor = SystemColors.WindowText
+    End Sub
+
+    ''' <summary>
+    ''' The left button sits between the caption and the box, the right one after the box. A
+    ''' hidden button gets empty bounds, so it never takes a click.
+    ''' </summary>
+    Private Sub f_SetButtonsBounds()
+        _LbtnBounds = Rectangle.Empty
+        _RbtnBounds = Rectangle.Empty
+        If _LbtnVisible Then
+            _LbtnBounds.Size = f_Get_ButtonSize(_LbtnImage)
+            _LbtnBounds.Location = New Point(ComboBox1.Left - _LbtnBounds.Width - 1, (Me.Height - _LbtnBounds.Height) \ 2)
+        End If
+        If _RbtnVisible Then
+            _RbtnBounds.Size = f_Get_ButtonSize(_RbtnImage)
+            _RbtnBounds.Location = New Point(ComboBox1.Right + 3, (Me.Height - _RbtnBounds.Height) \ 2)
+        End If
+    End Sub
+
+    Private Function f_Get_ButtonSize(ByVal p_Image As Image) As Size
+        If p_Image Is Nothing Then Return New Size(Me.Height - 2, Me.Height - 2)
+        Return New Size(CInt(p_Image.Width * _XScaleFactor), CInt(p_Image.Height * _YScaleFactor))
+    End Function
+
     ' Variables
     Private _ColorMan As VSColorManager
     ''' <summary>

@@ -113,6 +113,31 @@ Public Class VSDateTimeBox
         InitializeComponent()
         InitializeProperties()
     End Sub
+
+    Private Sub InitializeProperties()
+        Me.SetStyle(ControlStyles.ResizeRedraw Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer, True)
+        _ColorMan = New VSColorManager
+        _DateTimeInfo = CultureInfo.CurrentCulture.DateTimeFormat
+        _LabelFont = Me.Font
+        _LabelFormat = New StringFormat
+        _LabelFormat.Trimming = StringTrimming.EllipsisCharacter
+        _LabelFormat.FormatFlags = StringFormatFlags.NoWrap
+        _LineColor = SystemColors.Window
+        _BoxBackColor = SystemColors.Window
+        _BoxForeColor = SystemColors.WindowText
+        _BoxRoBackColor = Color.LemonChiffon
+        _BoxRoForeColor = Color.Black
+        _CalBackColor = Color.LemonChiffon
+        _CalForeColor = Color.Black
+        _CalTitleBackColor = Color.Gold
+        _CalTitleForeColor = Color.Black
+        _CalTrailingForeColor = Color.PaleGoldenrod
+        _LeftTextForeColor = Color.RoyalBlue
+        _MinDate = INTERNAL_NULLDATE
+        _MaxDate = #12/31/2999#
+        _BoxDate = INTERNAL_NULLDATE
+        BoxDataType = eDateTimeBoxDataType.Date
+    End Sub
 #End Region
 
 #Region "Proprietes de la BOX"

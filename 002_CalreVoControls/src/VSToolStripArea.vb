@@ -14,6 +14,15 @@ Public Class VSToolStripArea
     Private _ImageBounds As Rectangle
     Private _Font As Font
     Private _Format As StringFormat 'Permet d'afficher le texte (On doit être obligé de libérer)
+    Public Sub New(ByVal p_Parent As VSToolStripAreaMenuItem, ByVal p_Index As Integer)
+        _Parent = p_Parent
+        _Index = p_Index
+        _Text = ""
+        _Font = p_Parent.Font
+        _Format = New StringFormat
+        _Format.LineAlignment = StringAlignment.Center
+        _Format.Trimming = StringTrimming.EllipsisCharacter
+    End Sub
 #Region " Propriétés "
     Public Property Image() As Image
         Get

@@ -24,7 +24,7 @@ Public Class VSToolStripColorPickerButton : Inherits System.Windows.Forms.ToolSt
     ''' InitializeColorPicker is called.
     ''' </summary>
     <System.ComponentModel.Browsable(False)> _
-    <System.ComponentModel.DesignerSerializationVisibility(ComponentModel.DesignerSerializationVisibility.Hidden)> _
+    <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
     Public Property Colors() As List(Of Color)
         Get
             Return _Colors
