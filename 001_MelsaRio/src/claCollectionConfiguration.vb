@@ -30,8 +30,8 @@ Public Class claCollectionConfiguration
         If p_blnChargement Then
             For Each strFile As String In FileIO.FileSystem.GetFiles(claXmlIniManager.Get_CommonAppData_Path)
                 ' Only files named MelsaRio* with an .xml extension in any case are
-                ' loaded; 16 is the length of that prefix.
-                If Left$(IO.Path.GetFileName(strFile), 16) = "MelsaRio" _
+                ' loaded; 8 is the length of that prefix.
+                If Left$(IO.Path.GetFileName(strFile), 8) = "MelsaRio" _
                     And IO.Path.GetExtension(strFile).ToUpper = ".XML" Then
                     oConfig = New claConfiguration(IO.Path.GetFileName(strFile))
                     Me.Add(oConfig)

@@ -58,7 +58,7 @@ Public Class frm_DetailConfiguration
                 cbo_ListeServeurs.Enabled = False
                 cbo_ListeBases.Enabled = False
             Case Enumerations.e_ModeSaisie.Duplication
-                _ConfigurationCourante = New claConfiguration(DirectCast(_oBag.Configurations.Item(p_IdConfiguration), claConfiguration))
+                _ConfigurationCourante = New claConfiguration(DirectCast(_oBag.Configurations(p_IdConfiguration), claConfiguration))
                 _ConfigurationCourante.Description =
                     _ConfigurationCourante.Description &
                     _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0156", " (Copie) ")
@@ -67,7 +67,7 @@ Public Class frm_DetailConfiguration
                 cbo_ListeServeurs.Enabled = True
                 cbo_ListeBases.Enabled = True
             Case Enumerations.e_ModeSaisie.Consultation
-                _ConfigurationCourante = DirectCast(_oBag.Configurations.Item(p_IdConfiguration), claConfiguration)
+                _ConfigurationCourante = DirectCast(_oBag.Configurations(p_IdConfiguration), claConfiguration)
                 ' The identifier is padded to two digits, for example 7 gives "Config #07 :
                 ' Consultation".
                 Me.Text = _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0033", "Config") & " #" & Format(_ConfigurationCourante.Identifiant, "00") & " : " & _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0034", "Consultation")
@@ -340,7 +340,7 @@ Public Class frm_DetailConfiguration
                 If t.Etat = 267010 Then
                     lblStatut.BackColor = Color.Orange
                     lblStatut.Text = _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0029", "Tâche trouvée, désactivée")
-                ElseIf t.Etat = 267013 Then
+                ElseIf t.Etat = 267011 Then
                     lblStatut.Text = _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0030", "Tâche trouvée, jamais exécutée")
                     lblStatut.BackColor = Color.LightGreen
                     btn_ExecutionTache.Enabled = True
@@ -655,8 +655,8 @@ Public Class frm_DetailConfiguration
     End Sub
 
     ''' <summary>
-    ''' Every mode must pass Controler_Configuration, including its logon check. Consultation and
-    ''' Suppression then return True without saving. The cursor is put back to what it was on entry.
+    ''' Every mode must pass Controler_Configuration, including its logon check. Consultation then
+    ''' returns True without saving, and Suppression deletes the configuration. The cursor is put back to what it was on entry.
     ''' </summary>
     Private Function Configuration_Valider() As Boolean
         Dim _Cursor As Cursor = Me.Cursor
@@ -675,6 +675,7 @@ Public Class frm_DetailConfiguration
                     Configuration_Sauver()
                     Configuration_Valider = True
                 Case Enumerations.e_ModeSaisie.Suppression
+                    Configuration_Supprimer()
                     Configuration_Valider = True
             End Select
         End If

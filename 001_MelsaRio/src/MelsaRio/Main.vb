@@ -116,6 +116,7 @@ Module Main
 
         ' This is reached on every path, including after the Catch.
         w_Bag.Journal.Ajoute_Evenement(1, w_Bag.Localisation.GetText(0,"_#0116", "Fin de l'application"))
+        w_Bag.Journal.Sauvegarde()
 
     End Sub
 
