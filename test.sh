@@ -7,7 +7,7 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net452/xunit.cons
 log=$(mktemp)
 status=0
 for dll in tests/*/bin/Release/net48/*.Tests.dll; do
-  MONO_IOMAP=all xvfb-run -a mono "$runner" "$dll" 2>&1 | tee -a "$log" || status=1
+  MONO_IOMAP=all xvfb-run -a mono "$runner" "$dll" -noshadow 2>&1 | tee -a "$log" || status=1
 done
 read -r total bad < <(sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\).*/\1 \2 \3/p' "$log" |
   awk '{t+=$1; b+=$2+$3} END {print t+0, b+0}')

@@ -274,7 +274,7 @@ Public MustInherit Class claJournal
 
         _dsJournal.AcceptChanges()
 
-        For Each strFichier As String In IO.Directory.GetFiles(Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData) & "\Example Vendor\" & My.Application.Info.ProductName, My.Application.Info.ProductName & ".Diff.??.Log")
+        For Each strFichier As String In IO.Directory.GetFiles(Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData) & "\Example Vendor\" & My.Application.Info.ProductName, My.Application.Info.ProductName & ".Diff.??.log")
             Try
                 Dim fifoInfoFichier As IO.FileInfo
                 fifoInfoFichier = New IO.FileInfo(strFichier)
@@ -358,6 +358,7 @@ Public MustInherit Class claJournal
         Try
             ' Append creates the file when absent; only the schema is written, so the next ReadXml
             ' gets the table structure with no rows.
+            IO.Directory.CreateDirectory(p_strRepertoire)
             fstreamFichierJournal = IO.File.Open(p_strRepertoire & "\" & p_strNomFichier, IO.FileMode.Append)
             If fstreamFichierJournal Is Nothing Then
                 Return False

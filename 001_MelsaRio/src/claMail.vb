@@ -50,7 +50,7 @@ Public Class claMail
     Public Function ChargeMessage(ByVal p_strNom As String, ByVal p_blnHtml As Boolean) As Boolean
         Dim strModele As String
         Try
-            strModele = IO.File.ReadAllText(My.Application.Info.DirectoryPath & "\Mails\" & p_strNom & ".html")
+            strModele = IO.File.ReadAllText(IO.Path.GetDirectoryName(GetType(claMail).Assembly.Location) & "\Mails\" & p_strNom & ".html")
         Catch ex As Exception
             Return False
         End Try
