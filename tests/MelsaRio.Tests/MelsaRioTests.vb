@@ -8,6 +8,7 @@ Imports MelsaRio
 ''' data folder and an empty task folder.
 ''' </summary>
 Public Class MelsaRioTests
+    Implements IDisposable
 
     Private ReadOnly _strDonnees As String = claXmlIniManager.Get_CommonAppData_Path()
 
@@ -257,6 +258,83 @@ Public Class MelsaRioTests
         Dim r As DataRow = oBag.Journal.Journal.Tables("Evenements").Rows(0)
         Assert.Equal(CInt(e_NiveauLog.Erreur), CInt(r("Niveau")))
         Assert.Equal(42, CInt(r("Id_Categorie")))
+    End Sub
+
+    ''' <summary>
+    ''' Starts the SQL Server stand-in on a free loopback port over a fresh data folder holding p_Bases,
+    ''' and returns the server name to connect to.
+    ''' </summary>
+    Private Function DemarrerSqlServer(ParamArray p_Bases() As String) As String
+        _strDonneesSql = Path.Combine(Path.GetTempPath(), "melsario-tests-sql")
+        If Directory.Exists(_strDonneesSql) Then Directory.Delete(_strDonneesSql, True)
+        Directory.CreateDirectory(_strDonneesSql)
+        For Each strBase As String In p_Bases
+            File.WriteAllText(Path.Combine(_strDonneesSql, strBase & ".mdf"), "contenu de " & strBase)
+        Next
+        Dim intPort As Integer = PortLibre()
+        Dim strExe As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(MelsaRioTests).Assembly.Location), "../../../../../stubs/SqlServer/bin/Release/net48/SqlServerStandIn.exe"))
+        If Not File.Exists(strExe) Then strExe = strExe.Replace("/Release/", "/Debug/")
+        _oServeurSql = Process.Start(New ProcessStartInfo("mono", """" & strExe & """ --data """ & _strDonneesSql & """ --port " & intPort & " --browser-port " & PortLibre()) With {.UseShellExecute = False})
+        Dim dteFin As Date = Now.AddSeconds(10)
+        Do Until Now > dteFin
+            Try
+                Using c As New Net.Sockets.TcpClient("localhost", intPort)
+                End Using
+                Exit Do
+            Catch ex As Net.Sockets.SocketException
+                Threading.Thread.Sleep(100)
+            End Try
+        Loop
+        Return "localhost," & intPort
+    End Function
+
+    Private _oServeurSql As Process
+    Private _strDonneesSql As String
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _oServeurSql IsNot Nothing AndAlso Not _oServeurSql.HasExited Then _oServeurSql.Kill()
+    End Sub
+
+    <Fact>
+    Public Sub Databases_OfTheSoftwareAreListed_InTheirNumberOrder()
+        Dim strServeur As String = DemarrerSqlServer("FICH01", "reflexclient12", "reflexclient3", "doc_reflexclient3", "Tfs_Main", "autre")
+        Dim oInstance As New claInstanceSQLSERVER With {.NomServeur = strServeur}
+        Dim lst = New claCollectionBasesSQLSERVER(oInstance, e_Logiciels.ReflexClient).ListeBases
+        Assert.Equal({"reflexclient3", "reflexclient12"}, lst.Select(Function(b) b.Nom_Base))
+        Assert.Equal({"FICH01"}, New claCollectionBasesSQLSERVER(oInstance, e_Logiciels.Prosper).ListeBases.Select(Function(b) b.Nom_Base))
+    End Sub
+
+    <Fact>
+    Public Sub Backup_WritesTheJobFiles_KeepsTheConfiguredNumber_AndFailsForAMissingBase()
+        Dim oBag As New claBag
+        oBag.Journal.ChargeJournal()
+        Dim strServeur As String = DemarrerSqlServer("reflexclient3", "doc_reflexclient3")
+        Dim strDestination As String = _strDonneesSql & "-dest"
+        If Directory.Exists(strDestination) Then Directory.Delete(strDestination, True)
+        Directory.CreateDirectory(strDestination)
+        Dim oConfig As claConfiguration = NouvelleConfiguration(e_Logiciels.ReflexClient, "reflexclient3")
+        oConfig.Serveur = strServeur
+        oConfig.Repertoire_Destination = strDestination
+        oConfig.Nombre_Sauvegarde_Concervee = 2
+        oConfig.Enregistrement()
+        oBag.Configurations = New claCollectionConfiguration
+
+        For i As Integer = 1 To 3
+            Assert.True(oBag.Sauvegarde(oConfig.Identifiant, False, ""))
+            Threading.Thread.Sleep(1100)
+        Next
+        Dim tabJobs As String() = Directory.GetFiles(strDestination, "Config.01.reflexclient3.job.*.bak")
+        Assert.Equal(2, tabJobs.Length)
+        Assert.Contains("contenu de reflexclient3", File.ReadAllText(tabJobs(0)))
+        Assert.Equal(2, Directory.GetFiles(strDestination, "Config.01.Doc_reflexclient3.job.*.bak").Length)
+
+        Assert.True(oBag.Sauvegarde(oConfig.Identifiant, True, strDestination))
+        Assert.Single(Directory.GetFiles(strDestination, "Config.01.reflexclient3.instant.*.bak"))
+
+        File.Delete(Path.Combine(_strDonneesSql, "reflexclient3.mdf"))
+        Assert.False(oBag.Sauvegarde(oConfig.Identifiant, False, ""))
+        Dim tbl As DataTable = oBag.Journal.Journal.Tables("Evenements")
+        Assert.Contains(tbl.Rows.Cast(Of DataRow)(), Function(r) CStr(r("Description")).Contains("reflexclient3' does not exist"))
     End Sub
 
     <Fact>
