@@ -185,6 +185,22 @@ Public Class MelsaRioTests
         Assert.False(oMail.ChargeMessage("Inconnu", True))
     End Sub
 
+    ''' <summary>
+    ''' Waits, 10 seconds at most, until a server accepts connections on loopback port p_intPort.
+    ''' </summary>
+    Private Shared Sub AttendrePort(ByVal p_intPort As Integer)
+        Dim dteFin As Date = Now.AddSeconds(10)
+        Do Until Now > dteFin
+            Try
+                Using c As New Net.Sockets.TcpClient("localhost", p_intPort)
+                End Using
+                Exit Do
+            Catch ex As Net.Sockets.SocketException
+                Threading.Thread.Sleep(100)
+            End Try
+        Loop
+    End Sub
+
     Private Shared Function PortLibre() As Integer
         Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         l.Start()
@@ -207,16 +223,7 @@ Public Class MelsaRioTests
                                                     End SyncLock
                                                 End Sub
         oServeur.BeginOutputReadLine()
-        Dim dteFin As Date = Now.AddSeconds(10)
-        Do Until Now > dteFin
-            Try
-                Using c As New Net.Sockets.TcpClient("127.0.0.1", p_intPort)
-                End Using
-                Exit Do
-            Catch ex As Net.Sockets.SocketException
-                Threading.Thread.Sleep(100)
-            End Try
-        Loop
+        AttendrePort(p_intPort)
         Try
             p_Action()
             Threading.Thread.Sleep(500)
@@ -275,16 +282,7 @@ Public Class MelsaRioTests
         Dim strExe As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(GetType(MelsaRioTests).Assembly.Location), "../../../../../stubs/SqlServer/bin/Release/net48/SqlServerStandIn.exe"))
         If Not File.Exists(strExe) Then strExe = strExe.Replace("/Release/", "/Debug/")
         _oServeurSql = Process.Start(New ProcessStartInfo("mono", """" & strExe & """ --data """ & _strDonneesSql & """ --port " & intPort & " --browser-port " & PortLibre()) With {.UseShellExecute = False})
-        Dim dteFin As Date = Now.AddSeconds(10)
-        Do Until Now > dteFin
-            Try
-                Using c As New Net.Sockets.TcpClient("localhost", intPort)
-                End Using
-                Exit Do
-            Catch ex As Net.Sockets.SocketException
-                Threading.Thread.Sleep(100)
-            End Try
-        Loop
+        AttendrePort(intPort)
         Return "localhost," & intPort
     End Function
 
