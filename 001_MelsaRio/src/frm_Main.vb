@@ -66,14 +66,14 @@ Public Class frm_Main
         oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(3) With {.MappingName = "Serveur", .HeaderText = _oBag.Localisation.GetText(0, "_#0040", "Serveur/Instance"), .Width = 140})
         oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(4) With {.MappingName = "Base", .HeaderText = _oBag.Localisation.GetText(0, "_#0038", "Base"), .Width = 110})
         oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(5) With {.MappingName = "Repertoire_Destination", .HeaderText = _oBag.Localisation.GetText(0, "_#0052", "Répertoire de sauvegarde"), .Width = 180})
-        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(6) With {.MappingName = "Heure_Planification", .HeaderText = _oBag.Localisation.GetText(0, "_#0055", "Heure"), .Width = 50, .Format = "HH:mm"})
+        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(6) With {.MappingName = "Heure_Planification", .HeaderText = _oBag.Localisation.GetText(0, "_#0055", "Heure"), .Width = 50, .Format = "HH:mm", .ColumnType = eTextBoxColumnType.Date})
         oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(7) With {.MappingName = "Planification_Active", .HeaderText = _oBag.Localisation.GetText(0, "_#0056", "Planification Active"), .Width = 60, .ColumnType = eTextBoxColumnType.Boolean})
         grd_Configurations.TableStyles.Add(oStyle)
 
         oStyle = New DataGridTableStyle With {.MappingName = "Evenements"}
         col_Niveau = New VSDataGridTextBoxColumn(0) With {.MappingName = "Niveau", .HeaderText = "", .Width = 20, .ImageList = img_Niveaux}
         oStyle.GridColumnStyles.Add(col_Niveau)
-        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(1) With {.MappingName = "DateHeure", .HeaderText = _oBag.Localisation.GetText(0, "_#0109", "Date de l'évènement"), .Width = 130, .Format = "g"})
+        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(1) With {.MappingName = "DateHeure", .HeaderText = _oBag.Localisation.GetText(0, "_#0109", "Date de l'évènement"), .Width = 130, .Format = "g", .ColumnType = eTextBoxColumnType.Date})
         oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(2) With {.MappingName = "Origine", .HeaderText = _oBag.Localisation.GetText(0, "_#0084", "Source"), .Width = 150})
         oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(3) With {.MappingName = "Premiere_ligne", .HeaderText = _oBag.Localisation.GetText(0, "_#0037", "Description"), .Width = 500})
         grd_Journal.TableStyles.Add(oStyle)
@@ -124,6 +124,9 @@ Public Class frm_Main
             frm.StartPosition = FormStartPosition.CenterParent
             frm.ShowDialog(Me)
         End Using
+        ' The detail window cancels its closing and hides itself; Mono re-enables the owner only
+        ' when a dialog's FormClosed runs, so the main window is enabled again here.
+        Me.Enabled = True
         f_Rafraichir()
     End Sub
 
@@ -170,6 +173,9 @@ Public Class frm_Main
             frm.StartPosition = FormStartPosition.CenterParent
             frm.ShowDialog(Me)
         End Using
+        ' The detail window cancels its closing and hides itself; Mono re-enables the owner only
+        ' when a dialog's FormClosed runs, so the main window is enabled again here.
+        Me.Enabled = True
         f_Rafraichir()
     End Sub
 

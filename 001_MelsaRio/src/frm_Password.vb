@@ -23,10 +23,11 @@ Public Class frm_Password
     Private Sub frm_Password_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         Select Case e.CloseReason
-            ' Closing from the title bar or Alt+F4 reports Cancel to the caller.
+            ' Closing from the title bar or Alt+F4 reports Cancel to the caller. Mono also raises
+            ' UserClosing when a dialog ends after Valider, so a result already set is kept.
             Case CloseReason.UserClosing
 
-                Me.DialogResult = Windows.Forms.DialogResult.Cancel
+                If Me.DialogResult = Windows.Forms.DialogResult.None Then Me.DialogResult = Windows.Forms.DialogResult.Cancel
 
         End Select
 

@@ -3,8 +3,10 @@
 ' the program's logins, SQL batches and sp_executesql calls), and the SQL Browser request on UDP
 ' 1434. Its databases are the files NAME.mdf of its data folder (their content), with the recovery
 ' model in NAME.recovery (SIMPLE when absent). BACKUP writes a backup set holding the database's
-' content into the file named by @Disk, appended with NOINIT.
-'   mono SqlServerStandIn.exe --data DIR [--port 1433] [--browser-port 1434]
+' content into the file named by @Disk, appended with NOINIT. With --host NAME it also listens on
+' the addresses NAME resolves to: Mono resolves this machine's own name to its interface addresses,
+' not to loopback, so `--host $(hostname)` lets the program reach it under the machine's name.
+'   mono SqlServerStandIn.exe --data DIR [--port 1433] [--browser-port 1434] [--host NAME]
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text.RegularExpressions
@@ -22,36 +24,47 @@ Public Module Program
 
     Public Function Main(ByVal args() As String) As Integer
         Dim intBrowser As Integer = 1434
+        Dim lstAdresses As New List(Of IPAddress) From {IPAddress.Loopback}
         For i As Integer = 0 To args.Length - 2
             Select Case args(i)
                 Case "--data" : _Data = Path.GetFullPath(args(i + 1))
                 Case "--port" : _Port = CInt(args(i + 1))
                 Case "--browser-port" : intBrowser = CInt(args(i + 1))
+                Case "--host" : lstAdresses.AddRange(Dns.GetHostAddresses(args(i + 1)).Where(Function(a) a.AddressFamily = AddressFamily.InterNetwork AndAlso Not IPAddress.IsLoopback(a)))
             End Select
         Next
         If _Data Is Nothing Then
-            Console.Error.WriteLine("usage: SqlServerStandIn.exe --data DIR [--port 1433] [--browser-port 1434]")
+            Console.Error.WriteLine("usage: SqlServerStandIn.exe --data DIR [--port 1433] [--browser-port 1434] [--host NAME]")
             Return 1
         End If
         Directory.CreateDirectory(_Data)
-        Dim oBrowser As New Thread(Sub() Browser(intBrowser)) With {.IsBackground = True}
-        oBrowser.Start()
-        Dim oEcoute As New TcpListener(IPAddress.Loopback, _Port)
-        oEcoute.Start()
-        Console.WriteLine("SQL Server stand-in on 127.0.0.1:" & _Port & ", data in " & _Data)
+        For Each oAdresse As IPAddress In lstAdresses
+            Dim oBrowser As New Thread(Sub() Browser(oAdresse, intBrowser)) With {.IsBackground = True}
+            oBrowser.Start()
+            Dim oEcoute As New TcpListener(oAdresse, _Port)
+            oEcoute.Start()
+            Dim oAccepte As New Thread(Sub() Accepte(oEcoute)) With {.IsBackground = True}
+            oAccepte.Start()
+            Console.WriteLine("SQL Server stand-in on " & oAdresse.ToString & ":" & _Port & ", data in " & _Data)
+        Next
+        Thread.Sleep(Timeout.Infinite)
+        Return 0
+    End Function
+
+    Private Sub Accepte(ByVal oEcoute As TcpListener)
         Do
             Dim oClient As TcpClient = oEcoute.AcceptTcpClient()
             Dim t As New Thread(Sub() Session(oClient)) With {.IsBackground = True}
             t.Start()
         Loop
-    End Function
+    End Sub
 
     ''' <summary>
     ''' SQL Browser: any CLNT_ (U)CAST request gets this machine's one instance.
     ''' </summary>
-    Private Sub Browser(ByVal p_Port As Integer)
+    Private Sub Browser(ByVal p_Adresse As IPAddress, ByVal p_Port As Integer)
         Try
-            Using u As New UdpClient(New IPEndPoint(IPAddress.Loopback, p_Port))
+            Using u As New UdpClient(New IPEndPoint(p_Adresse, p_Port))
                 Do
                     Dim oDistant As New IPEndPoint(IPAddress.Any, 0)
                     Dim tab As Byte() = u.Receive(oDistant)
