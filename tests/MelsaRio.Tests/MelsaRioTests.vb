@@ -1,6 +1,7 @@
 Imports System.IO
 Imports CalreVo.Kernel
 Imports Calrevo.PlanificateurTache
+Imports CalreVo.Controls
 Imports MelsaRio
 
 ''' <summary>
@@ -333,6 +334,61 @@ Public Class MelsaRioTests
         Assert.False(oBag.Sauvegarde(oConfig.Identifiant, False, ""))
         Dim tbl As DataTable = oBag.Journal.Journal.Tables("Evenements")
         Assert.Contains(tbl.Rows.Cast(Of DataRow)(), Function(r) CStr(r("Description")).Contains("reflexclient3' does not exist"))
+    End Sub
+
+    Private Shared Function Membre(ByVal p_Objet As Object, ByVal p_strNom As String) As Object
+        Return p_Objet.GetType().GetProperty(p_strNom, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(p_Objet)
+    End Function
+
+    <Fact>
+    Public Sub Password_MatchingBoxesGiveOK_AndABareAccountLogsOnInItsDomain()
+        Dim strComptes As String = Path.Combine(Path.GetTempPath(), "melsario-tests-accounts")
+        File.WriteAllText(strComptes, Environment.UserDomainName & "\user:" & vbLf)
+        Environment.SetEnvironmentVariable("MELSARIO_ACCOUNTS", strComptes)
+        Dim oBag As New claBag
+        oBag.TermineChargement()
+        Using frm As New frm_Password(oBag)
+            AddHandler frm.Shown, Sub()
+                                      CType(Membre(frm, "txt_MotdePasse"), VSTextBox).BoxText = "secret"
+                                      CType(Membre(frm, "txt_ConfirmePass"), VSTextBox).BoxText = "secret"
+                                      CType(Membre(frm, "btn_Valider"), Button).PerformClick()
+                                  End Sub
+            Assert.Equal(DialogResult.OK, frm.ShowDialog())
+            Assert.Equal("secret", frm.Password)
+        End Using
+        Using frm As New frm_DetailConfiguration(oBag)
+            frm.Formulaire_Configurer(e_ModeSaisie.Creation, 0)
+            CType(Membre(frm, "txt_Compte"), VSTextBox).Text = "user"
+            Dim oControle As Reflection.MethodInfo = frm.GetType().GetMethod("f_ControleNomUtilisateur", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Assert.True(CBool(oControle.Invoke(frm, {"", True})))
+            Assert.Equal(Environment.UserDomainName & "\user", CType(Membre(frm, "txt_Compte"), VSTextBox).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MainWindow_IsEnabledAgain_WhenTheDetailWindowIsCancelled()
+        Dim oBag As New claBag
+        oBag.TermineChargement()
+        Using frm As New frm_Main(oBag)
+            frm.Formulaire_Configurer()
+            Dim oMinuterie As New Timer With {.Interval = 200}
+            AddHandler oMinuterie.Tick, Sub()
+                                            For Each oForm As Form In Application.OpenForms
+                                                If TypeOf oForm Is frm_DetailConfiguration AndAlso oForm.Visible Then CType(Membre(oForm, "btn_Annuler"), Button).PerformClick()
+                                            Next
+                                        End Sub
+            Dim blnActive As Boolean = False
+            AddHandler frm.Shown, Sub()
+                                      oMinuterie.Start()
+                                      frm.GetType().GetMethod("f_Detail", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {e_ModeSaisie.Creation})
+                                      oMinuterie.Stop()
+                                      blnActive = frm.Enabled
+                                      frm.Enabled = True
+                                      frm.Close()
+                                  End Sub
+            Application.Run(frm)
+            Assert.True(blnActive)
+        End Using
     End Sub
 
     <Fact>
