@@ -173,9 +173,6 @@ Public Class frm_Main
             frm.StartPosition = FormStartPosition.CenterParent
             frm.ShowDialog(Me)
         End Using
-        ' The detail window cancels its closing and hides itself; Mono re-enables the owner only
-        ' when a dialog's FormClosed runs, so the main window is enabled again here.
-        Me.Enabled = True
         f_Rafraichir()
     End Sub
 
