@@ -15,10 +15,12 @@ Imports System.Threading
 Public Module Program
 
     Private Const VERSION As String = "15.0.2000"
-    Private ReadOnly Logins As New Dictionary(Of String, String) From {
-        {"PROSPER", "<PROSPER_PASSWORD>"}, {"reflexclient", "<REFLEXCLIENT_PASSWORD>"},
-        {"user_reflexclient", "<USER_REFLEXCLIENT_PASSWORD>"}, {"user_directplanning", "<USER_DIRECTPLANNING_PASSWORD>"},
-        {"tfs", "<TFS_PASSWORD>"}}
+    ' The program's files send two placeholders for the same secret of some logins: each is taken.
+    Private ReadOnly Logins As New Dictionary(Of String, String()) From {
+        {"PROSPER", {"<PROSPER_PASSWORD>"}}, {"reflexclient", {"<REFLEXCLIENT_PASSWORD>"}},
+        {"user_reflexclient", {"<USER_REFLEXCLIENT_PASSWORD>", "<REFLEXCLIENT26_PASSWORD>"}},
+        {"user_directplanning", {"<USER_DIRECTPLANNING_PASSWORD>", "<DIRECTPLANNING_PASSWORD>"}},
+        {"tfs", {"<TFS_PASSWORD>"}}}
     Private _Data As String
     Private _Port As Integer = 1433
 
@@ -207,8 +209,8 @@ Public Module Program
             Dim b As Integer = d(ib + i) Xor &HA5
             pwd(i) = CByte(((b << 4) And &HF0) Or (b >> 4))
         Next
-        Dim strMotPasse As String = Nothing
-        If Not Logins.TryGetValue(strUser, strMotPasse) OrElse strMotPasse <> Encoding.Unicode.GetString(pwd) Then
+        Dim tabMotsPasse As String() = Nothing
+        If Not Logins.TryGetValue(strUser, tabMotsPasse) OrElse Not tabMotsPasse.Contains(Encoding.Unicode.GetString(pwd)) Then
             r.Erreur(18456, 14, "Login failed for user '" & strUser & "'.")
             r.Done(2, 0)
             Return r

@@ -296,11 +296,14 @@ Public Class MelsaRioTests
 
     <Fact>
     Public Sub Databases_OfTheSoftwareAreListed_InTheirNumberOrder()
-        Dim strServeur As String = DemarrerSqlServer("FICH01", "reflexclient12", "reflexclient3", "doc_reflexclient3", "Tfs_Main", "autre")
+        Dim strServeur As String = DemarrerSqlServer("FICH01", "reflexclient12", "reflexclient3", "doc_reflexclient3", "directplanning07", "Tfs_Main", "autre")
         Dim oInstance As New claInstanceSQLSERVER With {.NomServeur = strServeur}
         Dim lst = New claCollectionBasesSQLSERVER(oInstance, e_Logiciels.ReflexClient).ListeBases
         Assert.Equal({"reflexclient3", "reflexclient12"}, lst.Select(Function(b) b.Nom_Base))
         Assert.Equal({"FICH01"}, New claCollectionBasesSQLSERVER(oInstance, e_Logiciels.Prosper).ListeBases.Select(Function(b) b.Nom_Base))
+        ' ReflexClient 2.6 and DirectPlanning log on with the placeholders of this class, not those of claSauvegarde.
+        Assert.Equal({"reflexclient3", "reflexclient12"}, New claCollectionBasesSQLSERVER(oInstance, e_Logiciels.ReflexClient26).ListeBases.Select(Function(b) b.Nom_Base))
+        Assert.Equal({"directplanning07"}, New claCollectionBasesSQLSERVER(oInstance, e_Logiciels.DirectPlanning).ListeBases.Select(Function(b) b.Nom_Base))
     End Sub
 
     <Fact>
