@@ -22,20 +22,26 @@ Public Class ExampleForm
         Dim l_Text As New VSTextBox With {.LabelText = "Nom", .BoxText = "Dupont", .Location = New Point(10, 10), .Size = New Size(300, 20), .BoxWidth = 180}
         Dim l_Email As New VSEmailTextBox With {.LabelText = "E-mail", .BoxText = "jean@exemple.fr", .Location = New Point(10, 40), .Size = New Size(300, 20), .BoxWidth = 180}
         Dim l_Combo As New VSComboBox With {.LabelText = "Logiciel", .Location = New Point(10, 70), .Size = New Size(300, 22), .BoxWidth = 180}
-        l_Combo.AddKey("Prosper", 0)
-        l_Combo.AddKey("ReflexClient", 1)
+        Dim l_Logiciels As New DataTable
+        l_Logiciels.Columns.Add("Id", GetType(Integer))
+        l_Logiciels.Columns.Add("Nom", GetType(String))
+        l_Logiciels.Rows.Add(1, "Prosper")
+        l_Logiciels.Rows.Add(2, "ReflexClient")
+        l_Combo.DataSource = l_Logiciels
+        l_Combo.DisplayMember = "Nom"
+        l_Combo.ValueMember = "Id"
         l_Combo.SelectFirstItem()
         Dim l_Language As New VSLanguageBox With {.LabelText = "Langue", .Location = New Point(10, 100), .Size = New Size(300, 22), .BoxWidth = 180}
         l_Language.Fill("fr-FR")
         Dim l_Date As New VSDateTimeBox With {.LabelText = "Date", .Location = New Point(10, 130), .Size = New Size(300, 20), .BoxDataType = eDateTimeBoxDataType.DateTime, .BoxDate = Now}
         Dim l_Check As New VSCheckBox With {.LabelText = "Active", .Checked = True, .Location = New Point(10, 160), .Size = New Size(300, 20)}
-        Dim l_Flags As New VsFlagsCheckBoxes With {.Location = New Point(10, 190), .Size = New Size(420, 24)}
+        Dim l_Flags As New VsFlagsCheckBoxes With {.Location = New Point(10, 190), .Size = New Size(420, 24), .BoxWidth = 45}
         For Each l_Day As String In {"Lu", "Ma", "Me", "Je", "Ve", "Sa", "Di"}
             l_Flags.Add(l_Day)
         Next
         l_Flags.SetValue(1 Or 4 Or 16)
 
-        Dim l_Pad As New VSNotePad With {.LabelText = "Notes", .Location = New Point(450, 10), .Size = New Size(430, 160), .BoxText = "Texte du bloc-notes"}
+        Dim l_Pad As New VSNotePad With {.LabelText = "Notes", .Location = New Point(450, 10), .Size = New Size(430, 160), .BoxWidth = 380, .BoxText = "Texte du bloc-notes"}
         Dim l_Rich As New VSRichTextBox With {.Location = New Point(450, 180), .Size = New Size(430, 60), .Text = "Texte enrichi"}
         Dim l_Pad2 As New VSColorPad With {.LabelText = "Couleur", .Location = New Point(10, 220), .Size = New Size(420, 30)}
         l_Pad2.Colors = New List(Of Color)({Color.Red, Color.Green, Color.Blue, Color.Gold})
@@ -45,7 +51,8 @@ Public Class ExampleForm
         l_Split.BuildDropDownList()
 
         Dim l_Strip As New ToolStrip With {.Dock = DockStyle.Bottom}
-        Dim l_Picker As New VSToolStripColorPickerButton With {.Text = "Couleurs"}
+        ' Mono's stacked drop-down layouts throw when they open; two columns give the Table layout.
+        Dim l_Picker As New VSToolStripColorPickerButton With {.Text = "Couleurs", .ColumnCount = 2}
         l_Picker.Colors.AddRange({Color.Red, Color.Green, Color.Blue})
         l_Picker.InitializeColorPicker()
         AddHandler l_Picker.ColorClick, Sub(s, c) l_Rich.SelectionColor = c

@@ -396,6 +396,25 @@ Public Class VSSplitButton
     End Function
 
     ''' <summary>
+    ''' A split button draws itself: the button in its State, the arrow in the right-hand
+    ''' PushButtonWidth part that opens the menu, then the image and the text in the rest.
+    ''' </summary>
+    Protected Overrides Sub OnPaint(ByVal pevent As PaintEventArgs)
+        If Not _showSplit Then
+            MyBase.OnPaint(pevent)
+            Return
+        End If
+        Dim g As Graphics = pevent.Graphics
+        dropDownRectangle = New Rectangle(ClientRectangle.Right - PushButtonWidth - BorderSize, BorderSize, PushButtonWidth, ClientRectangle.Height - BorderSize * 2)
+        ButtonRenderer.DrawButton(g, ClientRectangle, If(State = 0, VisualStyles.PushButtonState.Normal, State))
+        g.DrawLine(SystemPens.ButtonShadow, dropDownRectangle.Left, dropDownRectangle.Top, dropDownRectangle.Left, dropDownRectangle.Bottom - 1)
+        PaintArrow(g, dropDownRectangle)
+        Dim rectContenu As New Rectangle(BorderSize, BorderSize, dropDownRectangle.Left - BorderSize, dropDownRectangle.Height)
+        If Not Image Is Nothing Then g.DrawImage(Image, ComputeImageRectangle(rectContenu))
+        TextRenderer.DrawText(g, Text, Font, rectContenu, ForeColor)
+    End Sub
+
+    ''' <summary>
     ''' imprime et agence la flêche 
     ''' </summary>
     Private Sub PaintArrow(ByVal g As Graphics, ByVal dropDownRect As Rectangle)

@@ -87,6 +87,24 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
+    Public Sub SplitButton_OpensItsMenu_FromAClickOnItsPaintedArrow()
+        Using l_Form As New Form
+            Dim l_Button As New VSColorSplitButton With {.AutoSize = False, .Size = New Size(120, 26)}
+            l_Button.AddColor(Color.Red, "Rouge")
+            l_Button.BuildDropDownList()
+            l_Form.Controls.Add(l_Button)
+            l_Form.Show()
+            l_Button.Refresh()
+            Dim l_MouseDown As Reflection.MethodInfo = GetType(Button).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            l_MouseDown.Invoke(l_Button, {New MouseEventArgs(MouseButtons.Left, 1, 10, 13, 0)})
+            Assert.False(l_Button.ContextMenuStrip.Visible)
+            l_MouseDown.Invoke(l_Button, {New MouseEventArgs(MouseButtons.Left, 1, 112, 13, 0)})
+            Assert.True(l_Button.ContextMenuStrip.Visible)
+            l_Button.ContextMenuStrip.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ColorPicker_RaisesTheClickedSwatchColor()
         Dim l_Button As New VSToolStripColorPickerButton
         l_Button.Colors.AddRange({Color.Red, Color.Blue})
