@@ -59,11 +59,12 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub LanguageBox_ListsTheNeutralLanguage_AndSelectsIt()
+    Public Sub LanguageBox_SelectsTheGivenLanguage_OrTheNeutralOneFirst()
         Dim l_Box As New VSLanguageBox
         l_Box.Fill("fr-FR")
         Assert.Equal("fr-FR", l_Box.SelectedKey)
-        Assert.True(l_Box.Items.Count >= 1)
+        l_Box.Fill("de-DE")
+        Assert.Equal("fr-FR", l_Box.SelectedKey)
     End Sub
 
     <Fact>
@@ -78,7 +79,7 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub NotePad_LoadsItsToolbar_AndAppendsLines()
+    Public Sub NotePad_AppendsLinesAfterItsText()
         Dim l_Pad As New VSNotePad
         l_Pad.BoxText = "un"
         l_Pad.AppendText("deux", True)
@@ -175,7 +176,14 @@ Public Class ControlsTests
         Assert.Equal(0, InkCount(l_Print, l_ValueArea))
         l_Box.BoxText = "Dupont"
         Assert.True(InkCount(l_Print, l_ValueArea) > 0)
+
+        Dim l_Email As New EmailBoxProbe With {.ShowMessageBoxOnError = False, .BoxText = "jean@exemple"}
+        l_Panel.Controls.Add(New Panel)
+        l_Panel.Controls(1).Controls.Add(l_Email)
         Assert.True(l_Manager.Valider_Saisie_VSTextBox(l_Panel.Controls))
+        ' As when the user leaves the box.
+        GetType(Control).GetMethod("OnValidating", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l_Email.Controls.OfType(Of TextBox).Single(), {New ComponentModel.CancelEventArgs})
+        Assert.False(l_Manager.Valider_Saisie_VSTextBox(l_Panel.Controls))
     End Sub
 
 End Class

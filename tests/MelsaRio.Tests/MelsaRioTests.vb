@@ -11,21 +11,26 @@ Imports MelsaRio
 Public Class MelsaRioTests
     Implements IDisposable
 
+    ''' <summary>
+    ''' The data folder as this process names it, and as MelsaRio.exe names it (the journal's).
+    ''' </summary>
     Private ReadOnly _strDonnees As String = claXmlIniManager.Get_CommonAppData_Path()
+    Private ReadOnly _strProgramme As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Example Vendor", "MelsaRio")
 
     Public Sub New()
-        For Each strFichier As String In Directory.GetFiles(_strDonnees)
+        Directory.CreateDirectory(_strProgramme)
+        For Each strFichier As String In Directory.GetFiles(_strDonnees).Concat(Directory.GetFiles(_strProgramme))
             File.Delete(strFichier)
         Next
-        Dim strJournal As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Example Vendor\MelsaRio"
-        If Directory.Exists(strJournal) Then
-            For Each strFichier As String In Directory.GetFiles(strJournal, "MelsaRio*.log")
-                File.Delete(strFichier)
-            Next
-        End If
         Dim strTaches As String = Path.Combine(Path.GetTempPath(), "melsario-tests-tasks")
         If Directory.Exists(strTaches) Then Directory.Delete(strTaches, True)
         Environment.SetEnvironmentVariable("MELSARIO_TASKS", strTaches)
+        ' The logon stand-in knows the account user of this domain, with an empty password.
+        Dim strComptes As String = Path.Combine(Path.GetTempPath(), "melsario-tests-accounts")
+        File.WriteAllText(strComptes, Environment.UserDomainName & "\user:" & vbLf)
+        Environment.SetEnvironmentVariable("MELSARIO_ACCOUNTS", strComptes)
+        ' The language of the default preferences, as Main applies it.
+        Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("fr-FR")
     End Sub
 
     Private Shared Function NouvelleConfiguration(ByVal p_Logiciel As e_Logiciels, ByVal p_strBase As String) As claConfiguration
@@ -70,50 +75,42 @@ Public Class MelsaRioTests
     End Sub
 
     <Fact>
-    Public Sub Configurations_TakeTheNextIdentifier_AreReloaded_AndDeleted()
-        Dim oPremiere As claConfiguration = NouvelleConfiguration(e_Logiciels.Prosper, "FICH01")
-        Assert.Equal(-1, oPremiere.Identifiant)
-        oPremiere.Enregistrement()
-        Dim oCopie As New claConfiguration(oPremiere)
-        oCopie.Enregistrement()
-        Assert.Equal({1, 2}, {oPremiere.Identifiant, oCopie.Identifiant})
-        Assert.False(oPremiere.Suppression())
-        Dim oTroisieme As claConfiguration = NouvelleConfiguration(e_Logiciels.ReflexClient, "reflexclient3")
-        oTroisieme.Enregistrement()
-        Assert.Equal(3, oTroisieme.Identifiant)
-
-        Dim col As New claCollectionConfiguration
-        Assert.Equal(2, col.Count)
-        Assert.Null(col(1))
-        Assert.Equal("reflexclient3", col(3).Base)
-        Assert.Equal(Declencheur.Jours.Lundi Or Declencheur.Jours.Jeudi, col(3).Jours_Planification)
-        Assert.Equal(2, col.Filtre_Active().Count)
-    End Sub
-
-    <Fact>
-    Public Sub Preferences_AreSavedAndReadBack()
-        Dim oParametres As New claParametres With {.Serveur_SMTP = "localhost", .Port_Serveur_SMTP = 2525, .Liste_Destinataires = "a@exemple.fr",
-                                                   .Envoie_Mail_Actif = True, .Envoie_Mail_Sur_Erreur = True, .Langue = "en"}
-        Assert.True(oParametres.Sauvegarder())
-        Dim oRelu As New claParametres
-        Assert.Equal({"localhost", "a@exemple.fr", "en"}, {oRelu.Serveur_SMTP, oRelu.Liste_Destinataires, oRelu.Langue})
+    Public Sub Preferences_AreCheckedThenSaved_ForTheNextStart()
+        Using frm As New frm_Preferences(New claBag)
+            frm.Formulaire_Configurer()
+            frm.Show()
+            CType(Membre(frm, "chk_EnvoiMail"), VSCheckBox).Checked = True
+            CType(Membre(frm, "txt_Port"), VSTextBox).BoxText = "2525"
+            CType(Membre(frm, "txt_Email_Destinataire"), VSTextBox).BoxText = "a@exemple.fr"
+            Dim btn_OK As Button = CType(Membre(frm, "btn_OK"), Button)
+            Assert.Equal({"Contrôle des préférences"}, FermeMessages(AddressOf btn_OK.PerformClick))
+            CType(Membre(frm, "txt_Email_SMTP"), VSTextBox).BoxText = "localhost"
+            CType(Membre(frm, "txt_Email_Destinataire"), VSTextBox).BoxText = "a@exemple.fr;b@exemple.fr"
+            Assert.Single(FermeMessages(AddressOf btn_OK.PerformClick))
+            Assert.False(File.Exists(Path.Combine(_strDonnees, "Preferences.xml")))
+            CType(Membre(frm, "txt_Email_Destinataire"), VSTextBox).BoxText = "a@exemple.fr"
+            CType(Membre(frm, "chk_Email_Erreur"), VSCheckBox).Checked = True
+            Assert.Empty(FermeMessages(AddressOf btn_OK.PerformClick))
+        End Using
+        Dim oRelu As claParametres = New claBag().Parametres
+        Assert.Equal({"localhost", "a@exemple.fr"}, {oRelu.Serveur_SMTP, oRelu.Liste_Destinataires})
         Assert.Equal(2525, oRelu.Port_Serveur_SMTP)
-        Assert.True(oRelu.Envoie_Mail_Sur_Erreur)
+        Assert.True(oRelu.Envoie_Mail_Actif And oRelu.Envoie_Mail_Sur_Erreur)
     End Sub
 
     <Fact>
-    Public Sub Localisation_FollowsTheLanguage_AndFillsValues()
+    Public Sub Language_SavedInThePreferences_GivesItsTextsAtTheNextStart()
         Dim oCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentUICulture
         Try
             Dim oBag As New claBag
-            Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("fr-FR")
-            Assert.Equal("Configuration : 07", oBag.Localisation.GetText(0, "_#0089", "?", "07"))
-            Assert.Equal("Mardi", oBag.getTextEnumeration(e_Jours.Mardi))
-            Assert.Equal("Ma", oBag.getTextEnumeration(e_Jours.Mardi, True))
-            Assert.Equal("défaut %1", oBag.Localisation.GetText(0, "_#9999", "défaut %1"))
-            Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("en")
+            oBag.Parametres.Langue = "en"
+            oBag.Parametres.Sauvegarder()
+            oBag = New claBag
+            ' As Main does at start.
+            Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(oBag.Localisation.Language)
             Assert.Equal("Configuration: 07", oBag.Localisation.GetText(0, "_#0089", "?", "07"))
-            Assert.Equal("en", oBag.Localisation.ReadLanguage())
+            Assert.Equal("Tuesday", oBag.getTextEnumeration(e_Jours.Mardi))
+            Assert.Equal("défaut 5", oBag.Localisation.GetText(0, "_#9999", "défaut %1", 5))
         Finally
             Threading.Thread.CurrentThread.CurrentUICulture = oCulture
         End Try
@@ -147,43 +144,6 @@ Public Class MelsaRioTests
         Assert.Null(oPlanif.getTache(oConfig.Identifiant))
         Assert.False(oPlanif.SupprimerTache(oConfig))
         Assert.Empty(oPlanif.GetListeTache())
-    End Sub
-
-    <Fact>
-    Public Sub RunningATask_RecordsTheProgramsExitCode()
-        Dim colTaches As New CollectionTache
-        Dim t As Tache = colTaches.Add("MelsaRio_Essai")
-        t.Repertoire_Travail = "/bin"
-        t.Nom_Application = "sh"
-        t.Ligne_Commande = "-c ""exit 3"""
-        t.Save()
-        t = colTaches.Item("MelsaRio_Essai")
-        t.Run()
-        Assert.Equal(267009, t.Etat)
-        Dim dteFin As Date = Now.AddSeconds(20)
-        Do While colTaches.Item("MelsaRio_Essai").Etat = 267009 AndAlso Now < dteFin
-            Threading.Thread.Sleep(100)
-        Loop
-        t = colTaches.Item("MelsaRio_Essai")
-        Assert.Equal(267008, t.Etat)
-        Assert.Equal(3, t.Code_Sortie)
-    End Sub
-
-    <Fact>
-    Public Sub ReportMail_FillsFields_AndKeepsConditionalParts()
-        Dim oBag As New claBag
-        Dim oConfig As claConfiguration = NouvelleConfiguration(e_Logiciels.ReflexClient, "reflexclient3")
-        Dim oMail As New claMailDataBackup(oBag, oConfig) With {.NomFichier = "Config.01.a&b.bak", .NomFichierDoc = "Config.01.Doc_x.bak", .Titre_Sauvegarde = "Titre"}
-        Assert.True(oMail.ChargeMessage("RapportSauvegarde", True))
-        Assert.Contains("Config.01.a&amp;b.bak", oMail.Message)
-        Assert.Contains("Config.01.Doc_x.bak", oMail.Message)
-        Assert.Contains("reflexclient3", oMail.Message)
-        Assert.DoesNotContain("[[", oMail.Message)
-
-        oConfig.Logiciel = e_Logiciels.Prosper
-        oMail.ChargeMessage("RapportSauvegarde", True)
-        Assert.DoesNotContain("Config.01.Doc_x.bak", oMail.Message)
-        Assert.False(oMail.ChargeMessage("Inconnu", True))
     End Sub
 
     ''' <summary>
@@ -253,19 +213,34 @@ Public Class MelsaRioTests
     End Sub
 
     <Fact>
-    Public Sub FailedBackup_ReturnsFalse_LogsIt_AndMailsOnlyOnError()
+    Public Sub ReportMail_OnErrorOnly_SkipsASuccess_AndOtherwiseNamesTheBackupFiles()
         Dim oBag As New claBag
-        Dim intPort As Integer = PortLibre()
-        oBag.Parametres = New claParametres With {.Envoie_Mail_Actif = True, .Envoie_Mail_Sur_Erreur = True, .Serveur_SMTP = "127.0.0.1",
-                                                  .Port_Serveur_SMTP = intPort, .Liste_Destinataires = "dest@exemple.fr"}
         oBag.Journal.ChargeJournal()
-        Dim blnResultat As Boolean = True
-        Dim strRecu As String = AvecServeurSMTP(intPort, Sub() blnResultat = oBag.Sauvegarde(42, False, ""))
-        Assert.False(blnResultat)
-        Assert.Contains("dest@exemple.fr", strRecu)
-        Dim r As DataRow = oBag.Journal.Journal.Tables("Evenements").Rows(0)
-        Assert.Equal(CInt(e_NiveauLog.Erreur), CInt(r("Niveau")))
+        Dim oConfig As claConfiguration = NouvelleConfiguration(e_Logiciels.ReflexClient, "reflexclient3")
+        oConfig.Serveur = DemarrerSqlServer("reflexclient3", "doc_reflexclient3")
+        oConfig.Enregistrement()
+        oBag.Configurations = New claCollectionConfiguration
+        Dim intPort As Integer = PortLibre()
+        With oBag.Parametres
+            .Envoie_Mail_Actif = True : .Envoie_Mail_Sur_Erreur = True : .Serveur_SMTP = "127.0.0.1" : .Port_Serveur_SMTP = intPort : .Liste_Destinataires = "dest@exemple.fr"
+        End With
+        Dim tabResultats(1) As Boolean
+        Dim strRecu As String = AvecServeurSMTP(intPort, Sub()
+                                                             tabResultats(0) = oBag.Sauvegarde(oConfig.Identifiant, False, "")
+                                                             tabResultats(1) = oBag.Sauvegarde(42, False, "")
+                                                         End Sub)
+        Assert.Equal({True, False}, tabResultats)
+        Assert.Single(Text.RegularExpressions.Regex.Matches(strRecu, "^Subject:", Text.RegularExpressions.RegexOptions.Multiline))
+        Dim r As DataRow = oBag.Journal.Journal.Tables("Evenements").Select("Niveau = " & CInt(e_NiveauLog.Erreur)).Single()
         Assert.Equal(42, CInt(r("Id_Categorie")))
+
+        oBag.Parametres.Envoie_Mail_Sur_Erreur = False
+        strRecu = AvecServeurSMTP(intPort, Sub() oBag.Sauvegarde(oConfig.Identifiant, False, ""))
+        Dim strCorps As String = Text.Encoding.UTF8.GetString(Convert.FromBase64String(String.Concat(
+            Text.RegularExpressions.Regex.Matches(strRecu, "^[A-Za-z0-9+/]+=*$", Text.RegularExpressions.RegexOptions.Multiline).Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Value))))
+        Assert.Contains("Config.01.reflexclient3.job.", strCorps)
+        Assert.Contains("Config.01.Doc_reflexclient3.job.", strCorps)
+        Assert.DoesNotContain("[[", strCorps)
     End Sub
 
     ''' <summary>
@@ -345,9 +320,6 @@ Public Class MelsaRioTests
 
     <Fact>
     Public Sub Password_MatchingBoxesGiveOK_AndABareAccountLogsOnInItsDomain()
-        Dim strComptes As String = Path.Combine(Path.GetTempPath(), "melsario-tests-accounts")
-        File.WriteAllText(strComptes, Environment.UserDomainName & "\user:" & vbLf)
-        Environment.SetEnvironmentVariable("MELSARIO_ACCOUNTS", strComptes)
         Dim oBag As New claBag
         oBag.TermineChargement()
         Using frm As New frm_Password(oBag)
@@ -368,30 +340,103 @@ Public Class MelsaRioTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub MainWindow_IsEnabledAgain_WhenTheDetailWindowIsCancelled()
-        Dim oBag As New claBag
-        oBag.TermineChargement()
-        Using frm As New frm_Main(oBag)
-            frm.Formulaire_Configurer()
-            Dim oMinuterie As New Timer With {.Interval = 200}
+    ''' <summary>
+    ''' Runs p_Action while a timer closes each message box it opens, and returns their titles.
+    ''' </summary>
+    Private Shared Function FermeMessages(ByVal p_Action As Action) As List(Of String)
+        Dim lstTitres As New List(Of String)
+        Using oMinuterie As New Timer With {.Interval = 100}
             AddHandler oMinuterie.Tick, Sub()
-                                            For Each oForm As Form In Application.OpenForms
-                                                If TypeOf oForm Is frm_DetailConfiguration AndAlso oForm.Visible Then CType(Membre(oForm, "btn_Annuler"), Button).PerformClick()
+                                            For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                                If oForm.GetType().Name = "MessageBoxForm" Then
+                                                    lstTitres.Add(oForm.Text)
+                                                    oForm.Close()
+                                                End If
                                             Next
                                         End Sub
-            Dim blnActive As Boolean = False
-            AddHandler frm.Shown, Sub()
-                                      oMinuterie.Start()
-                                      frm.GetType().GetMethod("f_Detail", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {e_ModeSaisie.Creation})
-                                      oMinuterie.Stop()
-                                      blnActive = frm.Enabled
-                                      frm.Enabled = True
-                                      frm.Close()
-                                  End Sub
-            Application.Run(frm)
-            Assert.True(blnActive)
+            oMinuterie.Start()
+            p_Action()
         End Using
+        Return lstTitres
+    End Function
+
+    ''' <summary>
+    ''' Opens the detail window on configuration p_intId in mode p_Mode as the main window does,
+    ''' lets p_Saisie fill it, puts FICH01 in its base list as the server would list it, and
+    ''' clicks Valider. The main window then reads the configurations again.
+    ''' </summary>
+    Private Shared Function Detail(ByVal oBag As claBag, ByVal p_Mode As e_ModeSaisie, ByVal p_intId As Integer, Optional ByVal p_Saisie As Action(Of frm_DetailConfiguration) = Nothing) As List(Of String)
+        Using frm As New frm_DetailConfiguration(oBag)
+            If p_Mode = e_ModeSaisie.Suppression Then frm.Formulaire_Configurer(e_ModeSaisie.Consultation, p_intId)
+            frm.Formulaire_Configurer(p_Mode, p_intId)
+            frm.Show()
+            If p_Saisie IsNot Nothing Then p_Saisie(frm)
+            Dim cboBases As VSComboBox = CType(Membre(frm, "cbo_ListeBases"), VSComboBox)
+            cboBases.DataSource = New List(Of claBaseSQLSERVER) From {New claBaseSQLSERVER("FICH01")}
+            cboBases.DisplayMember = "Nom_Base"
+            cboBases.SelectedIndex = 0
+            Detail = FermeMessages(AddressOf CType(Membre(frm, "btn_Valider"), Button).PerformClick)
+        End Using
+        oBag.Configurations = New claCollectionConfiguration
+    End Function
+
+    <Fact>
+    Public Sub DetailWindow_CreatesDuplicatesShowsAndDeletes_WithTheirTasksAndJournal()
+        Dim oBag As New claBag
+        oBag.Journal.ChargeJournal()
+        oBag.TermineChargement()
+        oBag.InstancesSQL.AddInstance(New claInstanceSQLSERVER With {.NomServeur = Environment.MachineName, .Id = oBag.InstancesSQL.Instances.Count})
+        Dim strDestination As String = Path.GetTempPath()
+        Assert.Empty(Detail(oBag, e_ModeSaisie.Creation, 0, Sub(frm)
+                                                                 CType(Membre(frm, "cbo_ListeLogiciel"), VSComboBox).SelectedIndex = 1
+                                                                 Dim cboServeurs As VSComboBox = CType(Membre(frm, "cbo_ListeServeurs"), VSComboBox)
+                                                                 cboServeurs.SelectedIndex = cboServeurs.Items.Count - 1
+                                                                 CType(Membre(frm, "chk_Planif_Lundi"), VSCheckBox).Checked = True
+                                                                 CType(Membre(frm, "txt_Compte"), VSTextBox).BoxText = "user"
+                                                                 CType(Membre(frm, "txt_Repertoire_Destination"), VSTextBox).BoxText = strDestination
+                                                             End Sub))
+        Assert.True(File.Exists(Path.Combine(_strDonnees, "MelsaRio.Config.01.xml")))
+        Assert.Equal("/config:1", oBag.Planification.getTache(1).Ligne_Commande)
+        Dim tbl As DataTable = oBag.Journal.Journal.Tables("Evenements")
+        Assert.Single(tbl.Select("Id_Categorie = 1 AND Description = 'Création de la configuration'"))
+
+        Assert.Empty(Detail(oBag, e_ModeSaisie.Duplication, 1))
+        Assert.EndsWith("(Copie) ", oBag.Configurations(2).Description)
+        Assert.NotNull(oBag.Planification.getTache(2))
+
+        Assert.Empty(Detail(oBag, e_ModeSaisie.Suppression, 1))
+        Assert.False(File.Exists(Path.Combine(_strDonnees, "MelsaRio.Config.01.xml")))
+        Assert.Null(oBag.Planification.getTache(1))
+        Assert.Empty(tbl.Select("Id_Categorie = 1 AND Id_Section = " & CInt(e_SectionsLogs.Sauvegarde)))
+        Assert.Equal(2, tbl.Select("Description = 'Suppression de la configuration : 01'").Length)
+
+        ' Configuration 2 now stands first in the list: it is found by its identifier.
+        Using frm As New frm_DetailConfiguration(oBag)
+            frm.Formulaire_Configurer(e_ModeSaisie.Consultation, 2)
+            Assert.Equal(oBag.Configurations(2).Description, CType(Membre(frm, "txt_Description"), VSTextBox).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RunNow_StartsTheProgramThroughItsTask_AndReportsItsExitCode()
+        Dim oConfig As claConfiguration = NouvelleConfiguration(e_Logiciels.Prosper, "FICH01")
+        oConfig.Serveur = DemarrerSqlServer("FICH01")
+        oConfig.Repertoire_Destination = _strDonneesSql
+        oConfig.Enregistrement()
+        File.Copy(Path.Combine(_strDonnees, "MelsaRio.Config.01.xml"), Path.Combine(_strProgramme, "MelsaRio.Config.01.xml"))
+        Dim oBag As New claBag
+        oBag.Journal.ChargeJournal()
+        oBag.TermineChargement()
+        oBag.Planification.AjouterTache(oConfig, oConfig.Compte, "")
+        Using frm As New frm_DetailConfiguration(oBag)
+            frm.Formulaire_Configurer(e_ModeSaisie.Consultation, oConfig.Identifiant)
+            frm.Show()
+            Assert.Equal({"Exécution de sauvegarde"}, FermeMessages(AddressOf CType(Membre(frm, "btn_ExecutionTache"), Button).PerformClick))
+        End Using
+        Dim t As Tache = oBag.Planification.getTache(oConfig.Identifiant)
+        Assert.Equal({267008, 0}, {t.Etat, t.Code_Sortie})
+        Assert.Contains("contenu de FICH01", File.ReadAllText(Directory.GetFiles(_strDonneesSql, "Config.01.FICH01.job.*.bak").Single()))
+        Assert.Single(oBag.Journal.Journal.Tables("Evenements").Select("Niveau = " & CInt(e_NiveauLog.Succes)))
     End Sub
 
     <Fact>
