@@ -64,9 +64,9 @@ Public Module Enumerations
     ''' The Visibilite attribute of an enumeration member, or "" when it has none.
     ''' </summary>
     Public Function GetVisibilite(ByVal p_Valeur As [Enum]) As String
-        Dim l_Champ As Reflection.FieldInfo = p_Valeur.GetType().GetField(p_Valeur.ToString())
-        Dim l_Attribut As VisibiliteAttribute = CType(Attribute.GetCustomAttribute(l_Champ, GetType(VisibiliteAttribute)), VisibiliteAttribute)
-        Return If(l_Attribut Is Nothing, "", l_Attribut.Visibilite)
+        Dim oChamp As Reflection.FieldInfo = p_Valeur.GetType().GetField(p_Valeur.ToString())
+        Dim oAttribut As VisibiliteAttribute = CType(Attribute.GetCustomAttribute(oChamp, GetType(VisibiliteAttribute)), VisibiliteAttribute)
+        Return If(oAttribut Is Nothing, "", oAttribut.Visibilite)
     End Function
 
 End Module

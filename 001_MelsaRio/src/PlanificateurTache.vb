@@ -135,12 +135,6 @@ Namespace Global.Calrevo.PlanificateurTache
             End Get
         End Property
 
-        Public ReadOnly Property Compte As String
-            Get
-                Return _oTache.Account
-            End Get
-        End Property
-
         ''' <summary>
         ''' 267008 ready, 267009 running, 267010 disabled, 267011 has not run.
         ''' </summary>
@@ -157,7 +151,8 @@ Namespace Global.Calrevo.PlanificateurTache
         End Property
 
         ''' <summary>
-        ''' The Windows account the task runs as; the password stays with the scheduler.
+        ''' The Windows account the task runs as. The stand-in scheduler runs every task as the
+        ''' current user, so it keeps the account name and has no use for the password.
         ''' </summary>
         Public Sub SetAccountInfo(ByVal p_strCompte As String, ByVal p_strMotPasse As String)
             _oTache.Account = p_strCompte

@@ -7,30 +7,69 @@ Imports CalreVo.Kernel
 ''' </summary>
 Public Class claBag
 
-    Public Property Parametres As claParametres
-    Public Property Localisation As claLocalisation
-    Public Property Journal As claJournalVsDataBackup
-    Public Property Configurations As claCollectionConfiguration
-    Public Property InstancesSQL As claCollectionSQLSERVER
-    Public Property Planification As claPlanificationTache
+    Private _oParametres As claParametres
+    Private _oLocalisation As claLocalisation
+    Private _oJournal As claJournalVsDataBackup
+    Private _oConfigurations As claCollectionConfiguration
+    Private _oInstancesSQL As claCollectionSQLSERVER
+    Private _oPlanification As claPlanificationTache
 
     Public Sub New()
         ' The product's data folder is created here, before the journal or any file is written.
         claXmlIniManager.Get_CommonAppData_Path()
-        Parametres = New claParametres
-        Localisation = New claLocalisation(Parametres.Langue)
-        Journal = New claJournalVsDataBackup(Me)
-        Journal.Initialise()
-        Configurations = New claCollectionConfiguration
-        Planification = New claPlanificationTache
+        _oParametres = New claParametres
+        _oLocalisation = New claLocalisation(_oParametres.Langue)
+        _oJournal = New claJournalVsDataBackup(Me)
+        _oJournal.Initialise()
+        _oConfigurations = New claCollectionConfiguration
+        _oPlanification = New claPlanificationTache
     End Sub
+
+    Public ReadOnly Property Parametres As claParametres
+        Get
+            Return _oParametres
+        End Get
+    End Property
+
+    Public ReadOnly Property Localisation As claLocalisation
+        Get
+            Return _oLocalisation
+        End Get
+    End Property
+
+    Public ReadOnly Property Journal As claJournalVsDataBackup
+        Get
+            Return _oJournal
+        End Get
+    End Property
+
+    Public Property Configurations As claCollectionConfiguration
+        Get
+            Return _oConfigurations
+        End Get
+        Set(value As claCollectionConfiguration)
+            _oConfigurations = value
+        End Set
+    End Property
+
+    Public ReadOnly Property InstancesSQL As claCollectionSQLSERVER
+        Get
+            Return _oInstancesSQL
+        End Get
+    End Property
+
+    Public ReadOnly Property Planification As claPlanificationTache
+        Get
+            Return _oPlanification
+        End Get
+    End Property
 
     ''' <summary>
     ''' The slow part of the start, done while the splash shows: the search for SQL Server
     ''' instances.
     ''' </summary>
     Public Sub TermineChargement()
-        InstancesSQL = New claCollectionSQLSERVER
+        _oInstancesSQL = New claCollectionSQLSERVER
     End Sub
 
     ''' <summary>

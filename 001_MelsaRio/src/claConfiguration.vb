@@ -9,10 +9,23 @@ Public Class claConfiguration
 
     Private Const cst_Prefixe As String = "MelsaRio.Config."
 
+    Private _intIdentifiant As Integer
+    Private _strDescription As String = ""
+    Private _eLogiciel As e_Logiciels = e_Logiciels.Aucun
+    Private _strServeur As String = ""
+    Private _strBase As String = ""
+    Private _strRepertoire_Destination As String = ""
+    Private _shtNombre_Sauvegarde_Concervee As Short = 1
+    Private _blnPlanification_Active As Boolean
+    Private _blnExecutionSiLoguer As Boolean
+    Private _dteHeure_Planification As Date
+    Private _eJours_Planification As Calrevo.PlanificateurTache.Declencheur.Jours
+    Private _strCompte As String = ""
+    Private _strMotPasse As String = ""
+
     Public Sub New()
         Identifiant = -1
         Heure_Planification = Today.AddHours(22)
-        Jours_Planification = CType(0, Calrevo.PlanificateurTache.Declencheur.Jours)
     End Sub
 
     ''' <summary>
@@ -25,20 +38,20 @@ Public Class claConfiguration
             Identifiant = 0
             Exit Sub
         End If
-        Dim x As XElement = XElement.Load(claXmlIniManager.Get_CommonAppData_Path & "\" & p_strNomFichier)
-        Identifiant = CInt(x.Element("Identifiant"))
-        Description = CStr(x.Element("Description"))
-        Logiciel = CType(CInt(x.Element("Logiciel")), e_Logiciels)
-        Serveur = CStr(x.Element("Serveur"))
-        Base = CStr(x.Element("Base"))
-        Repertoire_Destination = CStr(x.Element("Repertoire_Destination"))
-        Nombre_Sauvegarde_Concervee = CShort(CInt(x.Element("Nombre_Sauvegarde_Concervee")))
-        Planification_Active = CBool(x.Element("Planification_Active"))
-        ExecutionSiLoguer = CBool(x.Element("ExecutionSiLoguer"))
-        Heure_Planification = Date.Parse(CStr(x.Element("Heure_Planification")), Globalization.CultureInfo.InvariantCulture)
-        Jours_Planification = CType(CInt(x.Element("Jours_Planification")), Calrevo.PlanificateurTache.Declencheur.Jours)
-        Compte = CStr(x.Element("Compte"))
-        MotPasse = CStr(x.Element("MotPasse"))
+        Dim oXml As XElement = XElement.Load(claXmlIniManager.Get_CommonAppData_Path & "\" & p_strNomFichier)
+        Identifiant = CInt(oXml.Element("Identifiant"))
+        Description = CStr(oXml.Element("Description"))
+        Logiciel = CType(CInt(oXml.Element("Logiciel")), e_Logiciels)
+        Serveur = CStr(oXml.Element("Serveur"))
+        Base = CStr(oXml.Element("Base"))
+        Repertoire_Destination = CStr(oXml.Element("Repertoire_Destination"))
+        Nombre_Sauvegarde_Concervee = CShort(CInt(oXml.Element("Nombre_Sauvegarde_Concervee")))
+        Planification_Active = CBool(oXml.Element("Planification_Active"))
+        ExecutionSiLoguer = CBool(oXml.Element("ExecutionSiLoguer"))
+        Heure_Planification = Date.Parse(CStr(oXml.Element("Heure_Planification")), Globalization.CultureInfo.InvariantCulture)
+        Jours_Planification = CType(CInt(oXml.Element("Jours_Planification")), Calrevo.PlanificateurTache.Declencheur.Jours)
+        Compte = CStr(oXml.Element("Compte"))
+        MotPasse = CStr(oXml.Element("MotPasse"))
     End Sub
 
     ''' <summary>
@@ -61,18 +74,121 @@ Public Class claConfiguration
     End Sub
 
     Public Property Identifiant As Integer
-    Public Property Description As String = ""
-    Public Property Logiciel As e_Logiciels = e_Logiciels.Aucun
-    Public Property Serveur As String = ""
-    Public Property Base As String = ""
-    Public Property Repertoire_Destination As String = ""
-    Public Property Nombre_Sauvegarde_Concervee As Short = 1
+        Get
+            Return _intIdentifiant
+        End Get
+        Set(value As Integer)
+            _intIdentifiant = value
+        End Set
+    End Property
+
+    Public Property Description As String
+        Get
+            Return _strDescription
+        End Get
+        Set(value As String)
+            _strDescription = value
+        End Set
+    End Property
+
+    Public Property Logiciel As e_Logiciels
+        Get
+            Return _eLogiciel
+        End Get
+        Set(value As e_Logiciels)
+            _eLogiciel = value
+        End Set
+    End Property
+
+    Public Property Serveur As String
+        Get
+            Return _strServeur
+        End Get
+        Set(value As String)
+            _strServeur = value
+        End Set
+    End Property
+
+    Public Property Base As String
+        Get
+            Return _strBase
+        End Get
+        Set(value As String)
+            _strBase = value
+        End Set
+    End Property
+
+    Public Property Repertoire_Destination As String
+        Get
+            Return _strRepertoire_Destination
+        End Get
+        Set(value As String)
+            _strRepertoire_Destination = value
+        End Set
+    End Property
+
+    Public Property Nombre_Sauvegarde_Concervee As Short
+        Get
+            Return _shtNombre_Sauvegarde_Concervee
+        End Get
+        Set(value As Short)
+            _shtNombre_Sauvegarde_Concervee = value
+        End Set
+    End Property
+
     Public Property Planification_Active As Boolean
+        Get
+            Return _blnPlanification_Active
+        End Get
+        Set(value As Boolean)
+            _blnPlanification_Active = value
+        End Set
+    End Property
+
     Public Property ExecutionSiLoguer As Boolean
+        Get
+            Return _blnExecutionSiLoguer
+        End Get
+        Set(value As Boolean)
+            _blnExecutionSiLoguer = value
+        End Set
+    End Property
+
     Public Property Heure_Planification As Date
+        Get
+            Return _dteHeure_Planification
+        End Get
+        Set(value As Date)
+            _dteHeure_Planification = value
+        End Set
+    End Property
+
     <Browsable(False)> Public Property Jours_Planification As Calrevo.PlanificateurTache.Declencheur.Jours
-    Public Property Compte As String = ""
-    <Browsable(False)> Public Property MotPasse As String = ""
+        Get
+            Return _eJours_Planification
+        End Get
+        Set(value As Calrevo.PlanificateurTache.Declencheur.Jours)
+            _eJours_Planification = value
+        End Set
+    End Property
+
+    Public Property Compte As String
+        Get
+            Return _strCompte
+        End Get
+        Set(value As String)
+            _strCompte = value
+        End Set
+    End Property
+
+    <Browsable(False)> Public Property MotPasse As String
+        Get
+            Return _strMotPasse
+        End Get
+        Set(value As String)
+            _strMotPasse = value
+        End Set
+    End Property
 
     Private ReadOnly Property Chemin As String
         Get
@@ -94,7 +210,7 @@ Public Class claConfiguration
                 End If
             Next
         End If
-        Dim x As New XElement("Configuration",
+        Dim oXml As New XElement("Configuration",
             New XElement("Identifiant", Identifiant),
             New XElement("Description", Description),
             New XElement("Logiciel", CInt(Logiciel)),
@@ -108,7 +224,7 @@ Public Class claConfiguration
             New XElement("Jours_Planification", CInt(Jours_Planification)),
             New XElement("Compte", Compte),
             New XElement("MotPasse", MotPasse))
-        x.Save(Chemin)
+        oXml.Save(Chemin)
     End Sub
 
     ''' <summary>

@@ -358,7 +358,6 @@ Public MustInherit Class claJournal
         Try
             ' Append creates the file when absent; only the schema is written, so the next ReadXml
             ' gets the table structure with no rows.
-            IO.Directory.CreateDirectory(p_strRepertoire)
             fstreamFichierJournal = IO.File.Open(p_strRepertoire & "\" & p_strNomFichier, IO.FileMode.Append)
             If fstreamFichierJournal Is Nothing Then
                 Return False

@@ -11,24 +11,59 @@ Public Class claMail
     Protected _oBag As claBag
     Private _strMessage As String = ""
     Private _blnHtml As Boolean
-
-    Public Property AdresseExpediteur As String = ""
-    Public Property DestinataireA As String = ""
-    Public Property ServeurSMTP As String = ""
-    Public Property PortServeurSMTP As Integer = 25
-    Public Property Objet As String = ""
+    Private _strAdresseExpediteur As String = ""
+    Private _strDestinataireA As String = ""
+    Private _strServeurSMTP As String = ""
+    Private _intPortServeurSMTP As Integer = 25
+    Private _strObjet As String = ""
 
     Public Sub New(ByRef p_oBag As claBag)
         _oBag = p_oBag
     End Sub
 
-    ''' <summary>
-    ''' The body after ChargeMessage.
-    ''' </summary>
-    Public ReadOnly Property Message As String
+    Public Property AdresseExpediteur As String
         Get
-            Return _strMessage
+            Return _strAdresseExpediteur
         End Get
+        Set(value As String)
+            _strAdresseExpediteur = value
+        End Set
+    End Property
+
+    Public Property DestinataireA As String
+        Get
+            Return _strDestinataireA
+        End Get
+        Set(value As String)
+            _strDestinataireA = value
+        End Set
+    End Property
+
+    Public Property ServeurSMTP As String
+        Get
+            Return _strServeurSMTP
+        End Get
+        Set(value As String)
+            _strServeurSMTP = value
+        End Set
+    End Property
+
+    Public Property PortServeurSMTP As Integer
+        Get
+            Return _intPortServeurSMTP
+        End Get
+        Set(value As Integer)
+            _intPortServeurSMTP = value
+        End Set
+    End Property
+
+    Public Property Objet As String
+        Get
+            Return _strObjet
+        End Get
+        Set(value As String)
+            _strObjet = value
+        End Set
     End Property
 
     Friend Overridable Function GetValeur(ByVal p_strChamp As Object) As String

@@ -4,55 +4,20 @@ Imports CalreVo.Controls
 ''' Main window: the configurations above, the journal below, and a tool bar for the actions.
 ''' </summary>
 Public Class frm_Main
-    Inherits Form
 
     Private _oBag As claBag
-    Private WithEvents tls_Actions As New ToolStrip
-    Private WithEvents btn_Nouveau, btn_Dupliquer, btn_Consulter, btn_Modifier, btn_Supprimer, btn_SauvegardeImmediate, btn_Preferences, btn_EffacerJournal, btn_Quitter As ToolStripButton
-    Private spl_Main As New SplitContainer
-    Private WithEvents grd_Configurations As New VSDataGrid
-    Private WithEvents grd_Journal As New VSDataGrid
-    Private img_Niveaux As New ImageList
     Private WithEvents col_Logiciel As VSDataGridTextBoxColumn
     Private WithEvents col_Niveau As VSDataGridTextBoxColumn
     Private _dvJournal As DataView
 
     Public Sub New(ByRef p_oBag As claBag)
+
+        '   On lance l'initialisation du composant
+        Me.InitializeComponent()
+
         _oBag = p_oBag
-        Me.Size = New Size(1000, 650)
-        tls_Actions.Font = Me.Font
         Me.Text = My.Application.Info.ProductName
 
-        btn_Nouveau = New ToolStripButton("", My.Resources.Resources.fiche_new16)
-        btn_Dupliquer = New ToolStripButton("", My.Resources.Resources.copier16)
-        btn_Consulter = New ToolStripButton("", My.Resources.Resources.base_tool16)
-        btn_Modifier = New ToolStripButton("", My.Resources.Resources.fiche_edit16)
-        btn_Supprimer = New ToolStripButton("", My.Resources.Resources.fiche_supp16)
-        btn_SauvegardeImmediate = New ToolStripButton("", My.Resources.Resources.synchro16)
-        btn_Preferences = New ToolStripButton("", My.Resources.Resources.preference16)
-        btn_EffacerJournal = New ToolStripButton("", My.Resources.Resources.gomme)
-        btn_Quitter = New ToolStripButton("", My.Resources.Resources.quitter16)
-        tls_Actions.Items.AddRange(New ToolStripItem() {btn_Nouveau, btn_Dupliquer, btn_Consulter, btn_Modifier, btn_Supprimer, New ToolStripSeparator,
-                                   btn_SauvegardeImmediate, New ToolStripSeparator, btn_Preferences, btn_EffacerJournal, New ToolStripSeparator, btn_Quitter})
-        For Each oItem As ToolStripItem In tls_Actions.Items
-            oItem.DisplayStyle = ToolStripItemDisplayStyle.ImageAndText
-        Next
-
-        img_Niveaux.Images.Add(My.Resources.Resources.eventlogInfo)
-        img_Niveaux.Images.Add(My.Resources.Resources.eventlogWarn)
-        img_Niveaux.Images.Add(My.Resources.Resources.eventlogError)
-
-        grd_Configurations.Dock = DockStyle.Fill
-        grd_Configurations.ReadOnly = True
-        grd_Journal.Dock = DockStyle.Fill
-        grd_Journal.ReadOnly = True
-        spl_Main.Dock = DockStyle.Fill
-        spl_Main.Orientation = Orientation.Horizontal
-        spl_Main.SplitterDistance = 250
-        spl_Main.Panel1.Controls.Add(grd_Configurations)
-        spl_Main.Panel2.Controls.Add(grd_Journal)
-        Me.Controls.Add(spl_Main)
-        Me.Controls.Add(tls_Actions)
     End Sub
 
     Public Sub Formulaire_Configurer()

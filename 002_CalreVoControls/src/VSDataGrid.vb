@@ -12,9 +12,6 @@ End Class
 Public Class VSFormatCellEventArgs
     Inherits EventArgs
 
-    Public ReadOnly Grid As VSDataGrid
-    Public ReadOnly Table As Integer
-    Public ReadOnly Column As Integer
     Public ReadOnly Row As Integer
     Public ReadOnly RowState As eDataGridRowState
     Public TextFont As Font
@@ -31,9 +28,6 @@ Public Class VSFormatCellEventArgs
     Public ImageIndex As Object = DBNull.Value
 
     Public Sub New(ByVal p_Grid As VSDataGrid, ByVal p_Table As Integer, ByVal p_Column As Integer, ByVal p_Row As Integer, ByVal p_Font As Font, ByVal p_BackBrush As Brush, ByVal p_ForeBrush As Brush)
-        Grid = p_Grid
-        Table = p_Table
-        Column = p_Column
         Row = p_Row
         TextFont = p_Font
         BackBrush = p_BackBrush
