@@ -137,8 +137,7 @@ Public Class claBag
     End Function
 
     ''' <summary>
-    ''' Connection to the master database of p_strServeur with the login of the software. A software
-    ''' not listed gets an empty user.
+    ''' Connection to the master database of p_strServeur with the login of the software.
     ''' </summary>
     Public Function GetConnectionString(ByVal p_eLogiciel As e_Logiciels, ByVal p_strServeur As String) As String
         Dim strUser As String = ""

@@ -256,9 +256,31 @@ Public Class claSauvegarde
 
     Private Function f_GetConnectionString() As String
 
-        ' Connects to master with the software's SQL login (claBag.GetConnectionString) so ALTER and
-        ' BACKUP can address any database on the instance. Connection Timeout=0 waits without limit.
-        Return _oBag.GetConnectionString(_oConfiguration.Logiciel, _oConfiguration.Serveur) & "Connection Timeout=0;"
+        Dim strUser As String = ""
+        Dim strPassword As String = ""
+
+        Select Case _oConfiguration.Logiciel
+            Case e_Logiciels.Prosper
+                strUser = "PROSPER"
+                strPassword = "<PROSPER_PASSWORD>"
+            Case e_Logiciels.ReflexClient
+                strUser = "reflexclient"
+                strPassword = "<REFLEXCLIENT_PASSWORD>"
+            Case e_Logiciels.ReflexClient26
+                strUser = "user_reflexclient"
+                strPassword = "<USER_REFLEXCLIENT_PASSWORD>"
+            Case e_Logiciels.DirectPlanning
+                strUser = "user_directplanning"
+                strPassword = "<USER_DIRECTPLANNING_PASSWORD>"
+            Case e_Logiciels.TFS
+                strUser = "tfs"
+                strPassword = "<TFS_PASSWORD>"
+        End Select
+
+        ' Connects to master with SQL authentication so ALTER and BACKUP can address any database
+        ' on the instance. Connection Timeout=0 waits without limit. A product not listed above
+        ' gets an empty user.
+        Return "Server=" & _oConfiguration.Serveur & ";Database=master;User ID=" & strUser & ";Password=" & strPassword & ";Trusted_Connection=False;Connection Timeout=0;"
 
     End Function
 
