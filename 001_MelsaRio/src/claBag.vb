@@ -145,19 +145,19 @@ Public Class claBag
         Select Case p_eLogiciel
             Case e_Logiciels.Prosper
                 strUser = "PROSPER"
-                strPassword = "<PROSPER_PASSWORD>"
+                strPassword = System.Configuration.ConfigurationManager.AppSettings("PROSPER_PASSWORD")
             Case e_Logiciels.ReflexClient
                 strUser = "reflexclient"
-                strPassword = "<REFLEXCLIENT_PASSWORD>"
+                strPassword = System.Configuration.ConfigurationManager.AppSettings("REFLEXCLIENT_PASSWORD")
             Case e_Logiciels.ReflexClient26
                 strUser = "user_reflexclient"
-                strPassword = "<USER_REFLEXCLIENT_PASSWORD>"
+                strPassword = System.Configuration.ConfigurationManager.AppSettings("USER_REFLEXCLIENT_PASSWORD")
             Case e_Logiciels.DirectPlanning
                 strUser = "user_directplanning"
-                strPassword = "<USER_DIRECTPLANNING_PASSWORD>"
+                strPassword = System.Configuration.ConfigurationManager.AppSettings("USER_DIRECTPLANNING_PASSWORD")
             Case e_Logiciels.TFS
                 strUser = "tfs"
-                strPassword = "<TFS_PASSWORD>"
+                strPassword = System.Configuration.ConfigurationManager.AppSettings("TFS_PASSWORD")
         End Select
         Return "Server=" & p_strServeur & ";Database=master;User ID=" & strUser & ";Password=" & strPassword & ";Trusted_Connection=False;"
     End Function

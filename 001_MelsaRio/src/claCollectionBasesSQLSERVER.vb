@@ -50,32 +50,35 @@ Public Class claCollectionBasesSQLSERVER
             Dim _ErrorCode As Integer = _ex.ErrorCode
         Catch _exe As Exception
 
+        Finally
+            _myConnect.Dispose()
         End Try
     End Sub
 
     ''' <summary>
-    ''' Picks the SQL Server login for the chosen application. ReflexClient and ReflexClient26 use
-    ''' different logins even though they share one name pattern.
+    ''' Picks the SQL Server login for the chosen application, with its password from the program's
+    ''' appSettings. ReflexClient and ReflexClient26 use different logins even though they share
+    ''' one name pattern.
     ''' </summary>
     Private Function f_GetConnectionString() As String
         Select Case _eLogiciel
             Case Enumerations.e_Logiciels.Prosper
                 'Prosper : 
                 _strUser = "PROSPER"
-                _strPwd = "<PROSPER_PASSWORD>"
+                _strPwd = System.Configuration.ConfigurationManager.AppSettings("PROSPER_PASSWORD")
             Case Enumerations.e_Logiciels.ReflexClient
                 'reflexclient : 
                 _strUser = "reflexclient"
-                _strPwd = "<REFLEXCLIENT_PASSWORD>"
+                _strPwd = System.Configuration.ConfigurationManager.AppSettings("REFLEXCLIENT_PASSWORD")
             Case Enumerations.e_Logiciels.ReflexClient26
                 _strUser = "user_reflexclient"
-                _strPwd = "<REFLEXCLIENT26_PASSWORD>"
+                _strPwd = System.Configuration.ConfigurationManager.AppSettings("REFLEXCLIENT26_PASSWORD")
             Case Enumerations.e_Logiciels.DirectPlanning
                 _strUser = "user_directplanning"
-                _strPwd = "<DIRECTPLANNING_PASSWORD>"
+                _strPwd = System.Configuration.ConfigurationManager.AppSettings("DIRECTPLANNING_PASSWORD")
             Case Enumerations.e_Logiciels.TFS
                 _strUser = "tfs"
-                _strPwd = "<TFS_PASSWORD>"
+                _strPwd = System.Configuration.ConfigurationManager.AppSettings("TFS_PASSWORD")
         End Select
         ' Trusted_Connection=False makes the connection use the login above instead of Windows
         ' authentication. master is named because it exists on every instance, and the listing
@@ -203,7 +206,8 @@ Public Class claKeyBaseSQLSERVER
                     Return _Result1
                 End If
             End If
-            Return 1 'pas de numéro de base
+            ' Without a number on both sides, the names are compared as plain strings.
+            Return _strNomBase.CompareTo(_uneKeyBase._strNomBase) 'pas de numéro de base
         Else
             ' Any other argument type, including Nothing, is rejected.
             Throw New ArgumentException("l'objet n'est pas une clé de base")

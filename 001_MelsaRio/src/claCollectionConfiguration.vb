@@ -34,10 +34,8 @@ Public Class claCollectionConfiguration
                 If Left$(IO.Path.GetFileName(strFile), 8) = "MelsaRio" _
                     And IO.Path.GetExtension(strFile).ToUpper = ".XML" Then
                     oConfig = New claConfiguration(IO.Path.GetFileName(strFile))
+                    ' Add also puts the name at the index of its identifier.
                     Me.Add(oConfig)
-                    If oConfig.Identifiant > 0 Then
-                        Me._strTabNomConfiguration.Insert(CInt(oConfig.Identifiant), Format(oConfig.Identifiant, "00") & " : " & oConfig.Description)
-                    End If
                 End If
             Next
             ' When no settings file exists, a default configuration built from an empty file name
@@ -102,12 +100,12 @@ Public Class claCollectionConfiguration
             Me._oConfigs.Add(CInt(objConfigurations.Identifiant), objConfigurations)
             If objConfigurations.Identifiant > 0 Then
                 ' Pads the gaps with placeholders so a name sits at the index of its identifier.
-                ' For example, with 2 names and identifier 5, this adds --02--, --03-- and --04--
-                ' before inserting 05.
-                While Me._strTabNomConfiguration.Count < objConfigurations.Identifiant
+                ' For example, with 2 names and identifier 5, this adds --02-- to --05--, then
+                ' 05 takes the place of --05--, as it does when loaded after a higher identifier.
+                While Me._strTabNomConfiguration.Count <= objConfigurations.Identifiant
                     Me._strTabNomConfiguration.Add("--" & Format(Me._strTabNomConfiguration.Count, "00") & "-- : Deleted")
                 End While
-                Me._strTabNomConfiguration.Insert(CInt(objConfigurations.Identifiant), Format(objConfigurations.Identifiant, "00") & " : " & objConfigurations.Description)
+                Me._strTabNomConfiguration(CInt(objConfigurations.Identifiant)) = Format(objConfigurations.Identifiant, "00") & " : " & objConfigurations.Description
             End If
             ' Returns the new count, not the position of the item.
             Return Me._oConfigs.Count
@@ -158,7 +156,7 @@ Public Class claCollectionConfiguration
         End Get
         Set(ByVal value As Object)
             If value.GetType Is GetType(claConfiguration) Then
-                Me._oConfigs.Values(index) = CType(value, claConfiguration)
+                Me._oConfigs(Me._oConfigs.Keys(index)) = CType(value, claConfiguration)
             End If
         End Set
     End Property
@@ -207,13 +205,13 @@ Public Class claCollectionConfiguration
 
     Public ReadOnly Property IsSynchronized() As Boolean Implements ICollection.IsSynchronized
         Get
-            Return True
+            Return False
         End Get
     End Property
 
     Public ReadOnly Property SyncRoot() As Object Implements ICollection.SyncRoot
         Get
-            Return Nothing
+            Return Me
         End Get
     End Property
 

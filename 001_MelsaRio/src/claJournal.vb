@@ -46,7 +46,7 @@ Public MustInherit Class claJournal
     Public Sub New(p_strRepertoire As String)
         Me.New
         _strRepertoire = p_strRepertoire
-        _strNomFichier = _strNomApplication & ".log"
+        _strNomFichier = My.Application.Info.ProductName & ".log"
     End Sub
 
     Public Sub New(p_strRepertoire As String, p_strNomFichier As String)
@@ -95,7 +95,7 @@ Public MustInherit Class claJournal
         End If
 
         ' _dsJournal is only created by Initialise, which must therefore run before loading.
-        Chargement(p_strRepertoire, p_strNomFichier, p_Section)
+        If Not Chargement(p_strRepertoire, p_strNomFichier, p_Section) Then Return False
 
         ' Gère la Première_Ligne
         Dim dregEvt As dsJournal.EvenementsRow
@@ -105,11 +105,12 @@ Public MustInherit Class claJournal
             dregEvt.Premiere_ligne = StringTools.Get_1stLine(dregEvt.Description, True)
         Next
         _dsJournal.AcceptChanges()
+        Return True
 
     End Function
 
     Public Function Ajoute_Evenement(p_IdSection As Integer, p_IdCategorie As Integer, p_strDescription As String)
-        Ajoute_Evenement(p_IdSection, 0, p_strDescription, _strNomApplication, "0000", e_NiveauLog.Evenement)
+        Ajoute_Evenement(p_IdSection, p_IdCategorie, p_strDescription, _strNomApplication, "0000", e_NiveauLog.Evenement)
         Return True
     End Function
 
@@ -152,27 +153,28 @@ Public MustInherit Class claJournal
         While IO.File.Exists(_strRepertoire & "\" & My.Application.Info.ProductName & ".Diff." & Format(iCount, "00") & ".log")
             iCount += 1
         End While
-        ' If OpenWrite throws, for example because another process took that name meanwhile, the
-        ' next number is tried; -1 only serves to end the loop.
+        ' If OpenWrite throws because another process took that name meanwhile, the next number is
+        ' tried; any other failure, such as a missing folder, ends the loop with no stream.
         Do
             _strNomFichierDiff = My.Application.Info.ProductName & ".Diff." & Format(iCount, "00") & ".log"
             Try
                 _strStream = System.IO.File.OpenWrite(_strRepertoire & "\" & _strNomFichierDiff)
                 iCount = -1
             Catch ex As Exception
-                iCount = iCount + 1
+                iCount = If(IO.File.Exists(_strRepertoire & "\" & _strNomFichierDiff), iCount + 1, -1)
             End Try
         Loop While iCount <> -1
 
         If _strRepertoire.Trim.Length > 0 And _strNomFichier.Trim.Length > 0 Then
             If Not (_strStream Is Nothing) Then
                 ' GetChanges keeps only rows changed since the last AcceptChanges, so the change
-                ' file holds just the events added or deleted in this session.
-                _dsJournal.GetChanges.WriteXml(_strStream)
+                ' file holds just the events added or deleted in this session; with none, it stays empty.
+                If _dsJournal.HasChanges Then _dsJournal.GetChanges.WriteXml(_strStream)
                 _strStream.Close()
                 _blnSauvegarder = True
             End If
         End If
+        Return _blnSauvegarder
     End Function
 
     Public Function Efface_Journal() As Boolean
@@ -255,7 +257,7 @@ Public MustInherit Class claJournal
         dsTemp = New dsJournal
 
         ' The shared file may be held by another process; reading is tried up to 1001 times, 100
-        ' ms apart, so about 100 seconds before giving up silently.
+        ' ms apart, so about 100 seconds before giving up, leaving the file untouched.
         Do
             Try
                 _dsJournal.ReadXml(p_strRepertoire & "\" & p_strNomFichier)
@@ -265,6 +267,7 @@ Public MustInherit Class claJournal
                 i += 1
             End Try
         Loop While (blnChargé = False And i <= 1000)
+        If Not blnChargé Then Return False
 
         ' Loaded rows are committed first so that the rows Purge marks as deleted are the only
         ' pending changes, then committed in turn.
@@ -274,7 +277,7 @@ Public MustInherit Class claJournal
 
         _dsJournal.AcceptChanges()
 
-        For Each strFichier As String In IO.Directory.GetFiles(Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData) & "\Example Vendor\" & My.Application.Info.ProductName, My.Application.Info.ProductName & ".Diff.??.log")
+        For Each strFichier As String In IO.Directory.GetFiles(p_strRepertoire, My.Application.Info.ProductName & ".Diff.??.log")
             Try
                 Dim fifoInfoFichier As IO.FileInfo
                 fifoInfoFichier = New IO.FileInfo(strFichier)
@@ -350,6 +353,7 @@ Public MustInherit Class claJournal
 
         ' Committing here means Sauvegarde only writes events recorded after loading.
         _dsJournal.AcceptChanges()
+        Return True
 
     End Function
 

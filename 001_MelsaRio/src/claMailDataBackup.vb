@@ -142,15 +142,15 @@ Public Class claMailDataBackup
             Select Case p_Test.ToUpper
                 Case Is = "REFLEXCLIENT"
                     If Me._oConfiguration.Logiciel = Enumerations.e_Logiciels.ReflexClient Then
-                        Return True
+                        blnValeur = True
                     End If
                 Case Is = "PROSPER"
                     If Me._oConfiguration.Logiciel = Enumerations.e_Logiciels.Prosper Then
-                        Return True
+                        blnValeur = True
                     End If
                 Case Is = "DIRECTPLANNING"
                     ' DIRECTPLANNING is False whatever the configured software.
-                    Return False
+                    blnValeur = False
                 Case Else
                     blnValeur = False
             End Select

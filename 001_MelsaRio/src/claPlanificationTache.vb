@@ -129,6 +129,8 @@ Public Class claPlanificationTache
 
                 'on enregistre la tache dans les planifications de taches
                 oTache.Save()
+            Else
+                blnSucces = False
             End If
         Catch ex As Exception
             ' Any exception, including one from Save, gives False.

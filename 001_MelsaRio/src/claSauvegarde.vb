@@ -245,6 +245,8 @@ Public Class claSauvegarde
         End If
 
 
+        ' A connection opened for a previous configuration is closed before it takes the new one.
+        _oConnection.Close()
         _oConnection.ConnectionString = f_GetConnectionString()
         _oConnection.Open()
         If _oConnection.State <> ConnectionState.Open Then
@@ -262,19 +264,19 @@ Public Class claSauvegarde
         Select Case _oConfiguration.Logiciel
             Case e_Logiciels.Prosper
                 strUser = "PROSPER"
-                strPassword = "<PROSPER_PASSWORD>"
+                strPassword = System.Configuration.ConfigurationManager.AppSettings("PROSPER_PASSWORD")
             Case e_Logiciels.ReflexClient
                 strUser = "reflexclient"
-                strPassword = "<REFLEXCLIENT_PASSWORD>"
+                strPassword = System.Configuration.ConfigurationManager.AppSettings("REFLEXCLIENT_PASSWORD")
             Case e_Logiciels.ReflexClient26
                 strUser = "user_reflexclient"
-                strPassword = "<USER_REFLEXCLIENT_PASSWORD>"
+                strPassword = System.Configuration.ConfigurationManager.AppSettings("USER_REFLEXCLIENT_PASSWORD")
             Case e_Logiciels.DirectPlanning
                 strUser = "user_directplanning"
-                strPassword = "<USER_DIRECTPLANNING_PASSWORD>"
+                strPassword = System.Configuration.ConfigurationManager.AppSettings("USER_DIRECTPLANNING_PASSWORD")
             Case e_Logiciels.TFS
                 strUser = "tfs"
-                strPassword = "<TFS_PASSWORD>"
+                strPassword = System.Configuration.ConfigurationManager.AppSettings("TFS_PASSWORD")
         End Select
 
         ' Connects to master with SQL authentication so ALTER and BACKUP can address any database
@@ -383,8 +385,8 @@ Public Class claSauvegarde
         ' Returns the bare file name, e.g. identifiant 7 gives
         ' "Config.07.<Base>.job.yyyy-MM-dd-HH-mm-ss.bak". The caller prefixes the directory.
         strNom = "Config." & Format(_oConfiguration.Identifiant, "00") & "." & IIf(p_blnDoc, "Doc_", "") & _oConfiguration.Base & ".job." & Format(p_DteExecution, "yyyy-MM-dd-HH-mm-ss") & ".bak"
-        If FileIO.FileSystem.FileExists(strNom) = True Then
-            FileIO.FileSystem.DeleteFile(strNom)
+        If FileIO.FileSystem.FileExists(_oConfiguration.Repertoire_Destination & "\" & strNom) = True Then
+            FileIO.FileSystem.DeleteFile(_oConfiguration.Repertoire_Destination & "\" & strNom)
         End If
 
         Return strNom

@@ -535,6 +535,8 @@ Public Class frm_DetailConfiguration
             End If
             Me.Cursor = Cursors.Default
         End If
+        ' A task removed since the form opened has nothing to report beyond the launch.
+        If tache Is Nothing Then Exit Sub
 
         ' A non-zero exit code is logged as an error and zero as a success. Format keeps the code
         ' decimal with a literal x between the digits: 5 gives 0x05 and 26 gives 0x26.
@@ -695,10 +697,12 @@ Public Class frm_DetailConfiguration
     End Sub
 
     ''' <summary>
-    ''' Closing is cancelled and the form is only hidden, so the same instance can be shown again.
-    ''' This path skips the save prompt of Formulaire_Annuler_Saisie.
+    ''' Closing by the user is cancelled and the form is only hidden, so the same instance can be
+    ''' shown again. This path skips the save prompt of Formulaire_Annuler_Saisie. An application
+    ''' exit or a Windows shutdown closes it.
     ''' </summary>
     Private Sub frm_DetailPlanification_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        If e.CloseReason <> CloseReason.UserClosing And e.CloseReason <> CloseReason.None Then Exit Sub
         e.Cancel = True
         Me.Hide()
     End Sub
@@ -733,6 +737,7 @@ Public Class frm_DetailConfiguration
             _blnModification = True
             btn_ExecutionTache.Enabled = False
         End If
+        frmPassword.Dispose()
     End Sub
 
     ''' <summary>
@@ -897,6 +902,7 @@ Public Class frm_DetailConfiguration
                             MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End Try
         End If
+        cnxServeur.Dispose()
     End Sub
 
     ''' <summary>
@@ -910,19 +916,19 @@ Public Class frm_DetailConfiguration
         Select Case DirectCast(cbo_ListeLogiciel.SelectedItem, cboItem).Valeur
             Case Enumerations.e_Logiciels.Prosper
                 _User = "PROSPER"
-                _Password = "<PROSPER_DB_PASSWORD>"
+                _Password = System.Configuration.ConfigurationManager.AppSettings("PROSPER_DB_PASSWORD")
             Case Enumerations.e_Logiciels.ReflexClient
                 _User = "reflexclient"
-                _Password = "<REFLEXCLIENT_DB_PASSWORD>"
+                _Password = System.Configuration.ConfigurationManager.AppSettings("REFLEXCLIENT_DB_PASSWORD")
             Case Enumerations.e_Logiciels.ReflexClient26
                 _User = "user_reflexclient"
-                _Password = "<REFLEXCLIENT26_DB_PASSWORD>"
+                _Password = System.Configuration.ConfigurationManager.AppSettings("REFLEXCLIENT26_DB_PASSWORD")
             Case Enumerations.e_Logiciels.DirectPlanning
                 _User = "user_directplanning"
-                _Password = "<DIRECTPLANNING_DB_PASSWORD>"
+                _Password = System.Configuration.ConfigurationManager.AppSettings("DIRECTPLANNING_DB_PASSWORD")
             Case Enumerations.e_Logiciels.TFS
                 _User = "tfs"
-                _Password = "<TFS_DB_PASSWORD>"
+                _Password = System.Configuration.ConfigurationManager.AppSettings("TFS_DB_PASSWORD")
         End Select
         ' Construction de la chaine de connection
         Return "Server=" & p_Instance & ";Database=master;User ID=" & _User & ";Password=" & _Password & ";Trusted_Connection=False;"

@@ -47,7 +47,8 @@ Public Class frm_Preferences
 
         'email
         _oBag.Parametres.Serveur_SMTP = Me.txt_Email_SMTP.BoxText
-        _oBag.Parametres.Port_Serveur_SMTP = Integer.Parse(Me.txt_Port.BoxText)
+        ' A port that is not a number, accepted only when mail sending is off, is saved as 0.
+        Integer.TryParse(Me.txt_Port.BoxText, _oBag.Parametres.Port_Serveur_SMTP)
 
         _oBag.Parametres.Liste_Destinataires = Me.txt_Email_Destinataire.BoxText
         _oBag.Parametres.Envoie_Mail_Sur_Erreur = Me.chk_Email_Erreur.Checked
@@ -190,7 +191,7 @@ Public Class frm_Preferences
 
     Private Function f_Controle_Preferences() As Boolean
 
-        Dim w_Regex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("^[a-z0-9_.-]+@[a-z0-9.-]{2,}\.[a-z]{2,}$", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Dim w_Regex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("^[a-z0-9_.-]+@[a-z0-9.-]{2,}\.[a-z]{2,}(\s*[;,]\s*[a-z0-9_.-]+@[a-z0-9.-]{2,}\.[a-z]{2,})*$", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
         ' When mail sending is off, none of these checks run, so an empty server and empty
         ' recipients are accepted and saved.
@@ -201,6 +202,10 @@ Public Class frm_Preferences
             End If
 
             If Me.txt_Email_Destinataire.BoxText.Trim().Length = 0 Then
+                Return False
+            End If
+
+            If Not Integer.TryParse(Me.txt_Port.BoxText, Nothing) Then
                 Return False
             End If
 

@@ -43,15 +43,17 @@ Public Class MelsaRioTests
     <Fact>
     Public Sub Start_LogsItsEvents_AndTheJournalKeepsThemForTheNextRun()
         Dim oBag As New claBag
-        oBag.Journal.ChargeJournal()
+        Assert.True(oBag.Journal.ChargeJournal())
         oBag.Journal.Ajoute_Evenement(1, "Démarrage de l'application")
         Dim frm As New frm_Main(oBag)
         frm.Formulaire_Configurer()
         frm.Dispose()
-        oBag.Journal.Sauvegarde()
+        Assert.True(oBag.Journal.Sauvegarde())
 
         Dim oSuivant As New claBag
         oSuivant.Journal.ChargeJournal()
+        ' A run that logs nothing saves an empty change file.
+        Assert.True(oSuivant.Journal.Sauvegarde())
         Dim tbl As DataTable = oSuivant.Journal.Journal.Tables("Evenements")
         Assert.Equal(1, tbl.Rows.Count)
         Assert.Equal("Démarrage de l'application", tbl.Rows(0)("Description"))
@@ -72,6 +74,18 @@ Public Class MelsaRioTests
         Assert.Equal(1, tbl.Select("", "", DataViewRowState.CurrentRows).Length)
         Assert.True(oBag.Journal.Efface_Journal())
         Assert.Equal(0, oBag.Journal.Journal.Tables("Evenements").Rows.Count)
+
+        ' A journal kept in another folder finds its change files there, with their categories.
+        Dim strAutre As String = Path.Combine(Path.GetTempPath(), "melsario-tests-journal")
+        If Directory.Exists(strAutre) Then Directory.Delete(strAutre, True)
+        Directory.CreateDirectory(strAutre)
+        oBag = New claBag
+        oBag.Journal.ChargeJournal(strAutre, "Autre.log")
+        oBag.Journal.Ajoute_Evenement(2, 5, "Événement de la configuration 5")
+        oBag.Journal.Sauvegarde()
+        oBag = New claBag
+        oBag.Journal.ChargeJournal(strAutre, "Autre.log")
+        Assert.Equal(5, CInt(oBag.Journal.Journal.Tables("Evenements").Rows.Cast(Of DataRow).Single()("Id_Categorie")))
     End Sub
 
     <Fact>
@@ -85,15 +99,18 @@ Public Class MelsaRioTests
             Dim btn_OK As Button = CType(Membre(frm, "btn_OK"), Button)
             Assert.Equal({"Contrôle des préférences"}, FermeMessages(AddressOf btn_OK.PerformClick))
             CType(Membre(frm, "txt_Email_SMTP"), VSTextBox).BoxText = "localhost"
-            CType(Membre(frm, "txt_Email_Destinataire"), VSTextBox).BoxText = "a@exemple.fr;b@exemple.fr"
+            CType(Membre(frm, "txt_Email_Destinataire"), VSTextBox).BoxText = "a@exemple.fr;pas-une-adresse"
+            Assert.Single(FermeMessages(AddressOf btn_OK.PerformClick))
+            CType(Membre(frm, "txt_Email_Destinataire"), VSTextBox).BoxText = "a@exemple.fr; b@exemple.fr"
+            CType(Membre(frm, "txt_Port"), VSTextBox).BoxText = ""
             Assert.Single(FermeMessages(AddressOf btn_OK.PerformClick))
             Assert.False(File.Exists(Path.Combine(_strDonnees, "Preferences.xml")))
-            CType(Membre(frm, "txt_Email_Destinataire"), VSTextBox).BoxText = "a@exemple.fr"
+            CType(Membre(frm, "txt_Port"), VSTextBox).BoxText = "2525"
             CType(Membre(frm, "chk_Email_Erreur"), VSCheckBox).Checked = True
             Assert.Empty(FermeMessages(AddressOf btn_OK.PerformClick))
         End Using
         Dim oRelu As claParametres = New claBag().Parametres
-        Assert.Equal({"localhost", "a@exemple.fr"}, {oRelu.Serveur_SMTP, oRelu.Liste_Destinataires})
+        Assert.Equal({"localhost", "a@exemple.fr; b@exemple.fr"}, {oRelu.Serveur_SMTP, oRelu.Liste_Destinataires})
         Assert.Equal(2525, oRelu.Port_Serveur_SMTP)
         Assert.True(oRelu.Envoie_Mail_Actif And oRelu.Envoie_Mail_Sur_Erreur)
     End Sub
@@ -241,6 +258,8 @@ Public Class MelsaRioTests
         Assert.Contains("Config.01.reflexclient3.job.", strCorps)
         Assert.Contains("Config.01.Doc_reflexclient3.job.", strCorps)
         Assert.DoesNotContain("[[", strCorps)
+        Dim oCondition As Reflection.MethodInfo = GetType(claMailDataBackup).GetMethod("TestCondition", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Assert.False(CBool(oCondition.Invoke(New claMailDataBackup(oBag, oConfig), {"!REFLEXCLIENT"})))
     End Sub
 
     ''' <summary>
@@ -296,10 +315,14 @@ Public Class MelsaRioTests
         oConfig.Enregistrement()
         oBag.Configurations = New claCollectionConfiguration
 
-        For i As Integer = 1 To 3
+        For i As Integer = 1 To 2
             Assert.True(oBag.Sauvegarde(oConfig.Identifiant, False, ""))
             Threading.Thread.Sleep(1100)
         Next
+        ' A backup object given its configuration a second time.
+        Dim oSauvegarde As New claSauvegarde(oBag, oConfig)
+        oSauvegarde.Configuration = oConfig
+        Assert.True(oSauvegarde.Sauvegarde())
         Dim tabJobs As String() = Directory.GetFiles(strDestination, "Config.01.reflexclient3.job.*.bak")
         Assert.Equal(2, tabJobs.Length)
         Assert.Contains("contenu de reflexclient3", File.ReadAllText(tabJobs(0)))
@@ -402,6 +425,7 @@ Public Class MelsaRioTests
 
         Assert.Empty(Detail(oBag, e_ModeSaisie.Duplication, 1))
         Assert.EndsWith("(Copie) ", oBag.Configurations(2).Description)
+        Assert.Equal({"02 : " & oBag.Configurations(2).Description, ""}, {oBag.Configurations.NomConfiguration(2), oBag.Configurations.NomConfiguration(3)})
         Assert.NotNull(oBag.Planification.getTache(2))
 
         Assert.Empty(Detail(oBag, e_ModeSaisie.Suppression, 1))
@@ -437,6 +461,14 @@ Public Class MelsaRioTests
         Assert.Equal({267008, 0}, {t.Etat, t.Code_Sortie})
         Assert.Contains("contenu de FICH01", File.ReadAllText(Directory.GetFiles(_strDonneesSql, "Config.01.FICH01.job.*.bak").Single()))
         Assert.Single(oBag.Journal.Journal.Tables("Evenements").Select("Niveau = " & CInt(e_NiveauLog.Succes)))
+
+        ' The task removed while the window shows it: the run reports nothing more.
+        Using frm As New frm_DetailConfiguration(oBag)
+            frm.Formulaire_Configurer(e_ModeSaisie.Consultation, oConfig.Identifiant)
+            frm.Show()
+            oBag.Planification.SupprimerTache(oConfig)
+            Assert.Empty(FermeMessages(AddressOf CType(Membre(frm, "btn_ExecutionTache"), Button).PerformClick))
+        End Using
     End Sub
 
     <Fact>
