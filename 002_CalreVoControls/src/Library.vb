@@ -699,6 +699,7 @@ Public Class VSBaseBox
         ' ' Draw Background...
         Dim b As New SolidBrush(_BackColor)
         g.FillRectangle(b, _Rect)
+        b.Dispose()
         ' ' Draw Selection Rectangle
         If _Selected Then
             Dim p As Pen
@@ -712,11 +713,13 @@ Public Class VSBaseBox
             selrect.Width = _Rect.Width
             selrect.Height = _Rect.Height
             g.DrawRectangle(p, selrect)
+            p.Dispose()
         Else
             'Draw Border...
             If Not _BorderColor.Equals(_BackColor) Then
                 Dim p As New Pen(_BorderColor, 1)
                 g.DrawRectangle(p, _Rect)
+                p.Dispose()
             End If
         End If
     End Sub
@@ -898,8 +901,9 @@ Public Class VS5LabelsBaseBox
 
     Protected Overridable Function FormatText(ByVal p_Text As String, ByVal p_Line As Integer) As String
         ' Runs once per line before DrawString and replaces any brush set through TextBrush. The
-        ' base version always paints with _ForeBrush, created black in New; ForeColor is not read
-        ' here. An override can choose a brush per line from p_Line.
+        ' base version always paints with _ForeBrush, in ForeColor. An override can choose a brush
+        ' per line from p_Line.
+        _ForeBrush.Color = _ForeColor
         _TextBrush = _ForeBrush
         Return p_Text
     End Function

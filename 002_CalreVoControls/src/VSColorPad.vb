@@ -60,13 +60,13 @@ Public Class VSColorPad
     End Sub
 
     Public Overloads Sub Dispose()
-        If Me.Disposing Then
+        If Not Me.IsDisposed Then
             Try
                 RemoveHandler _ColorButton.ColorClick, AddressOf ColorButton_Click
             Catch
             End Try
         End If
-        MyBase.Dispose(Me.Disposing)
+        MyBase.Dispose()
     End Sub
 
     <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
@@ -125,6 +125,7 @@ Public Class VSColorPad
         End Get
         Set(ByVal value As Color)
             _LineColor = value
+            Invalidate()
         End Set
     End Property
 
@@ -158,7 +159,7 @@ Public Class VSColorPad
         End Set
     End Property
 
-    <DefaultValue(GetType(System.Drawing.Color), "0, 255, 255, 255")> _
+    <DefaultValue(GetType(System.Drawing.Color), "255, 255, 255, 255")> _
     <Category("Appearance")> _
     <Description("Obtient ou définit la couleur sélectionnée")> _
     Public Property SelectedColor() As System.Drawing.Color
@@ -172,7 +173,7 @@ Public Class VSColorPad
         End Set
     End Property
 
-    <DefaultValue(&HFFFFFF)> _
+    <DefaultValue(-1)> _
     <Category("Appearance")> _
     <Description("Obtient ou définit la couleur sélectionnée (sous forme d'entier")> _
     <Bindable(True)> _
@@ -281,12 +282,14 @@ Public Class VSColorPad
         _LabelFormat.Alignment = _LabelAlignment
         _LabelFormat.LineAlignment = StringAlignment.Center
         g.DrawString(_LabelText, Me.Font, oBrush, oRect, _LabelFormat)
+        oBrush.Dispose()
         If _LabelUnderline Then
             Dim oPoint1 As New Point(0, Me.Height - 1)
             Dim oPoint2 As New Point(oRect.Width, Me.Height - 1)
             Dim oPen As New Pen(_LineColor)
 
             g.DrawLine(oPen, oPoint1, oPoint2)
+            oPen.Dispose()
         End If
     End Sub
 
@@ -344,6 +347,7 @@ Public Class VSColorPad
     Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
         ' Resizing only invalidates the control, because the swatch position and the label area
         ' are recomputed in OnPaint.
+        MyBase.OnResize(e)
         Invalidate()
     End Sub
 

@@ -80,7 +80,7 @@ Public Class VSColorSplitButton
 
     <Category("Appearance")> _
     <Description("Obtient ou définit la couleur sélectionnée")> _
-    <DefaultValue(GetType(Color), "0, 255, 255, 255")> _
+    <DefaultValue(GetType(Color), "255, 255, 255, 255")> _
     Public Property SelectedColor() As Color
         Get
             Return Color.FromArgb(_SelectedColorARGB)
@@ -92,7 +92,7 @@ Public Class VSColorSplitButton
 
     <Category("Appearance")> _
     <Description("Obtient ou définit la couleur sélectionnée (sous forme d'entier")> _
-    <DefaultValue(16777215)> _
+    <DefaultValue(-1)> _
     <Bindable(True)> _
     Public Property SelectedColorARGB() As Integer
         Get
@@ -102,6 +102,7 @@ Public Class VSColorSplitButton
             ' A value of 0 means "use the default colour": the swatch shows _DefaultColor and
             ' the default menu item is checked.
             _SelectedColorARGB = value
+            If Me.Image IsNot Nothing Then Me.Image.Dispose()
             If value = 0 Then
                 Me.Image = f_Creer_Bitmap_Couleur(_DefaultColor)
             Else
@@ -197,6 +198,9 @@ Public Class VSColorSplitButton
         Dim l_ColorFound As Boolean = False
         ' Item order is: default item and separator, listed colours, then separator and custom
         ' item.
+        For i As Integer = _menu.Items.Count - 1 To 0 Step -1
+            _menu.Items(i).Dispose()
+        Next
         _menu.Items.Clear()
 
         If _DefaultColorItemVisible Then

@@ -168,19 +168,19 @@ Public Class VSComboBox
         ' compared with the working area. For example, with a 1920x1040 working area, a button at
         ' screen (1800, 500) and a 300x200 form, X becomes 1620 and Y stays 500.
         Dim BtnRect As Rectangle = Me.RectangleToScreen(BtnBounds)
-        Dim ScreenSize As Rectangle = Windows.Forms.SystemInformation.WorkingArea
+        Dim ScreenSize As Rectangle = Screen.FromRectangle(BtnRect).WorkingArea
         Dim PopUpLoc As Point
 
         ' Left du controle
-        If BtnRect.Left + FormSize.Width > ScreenSize.Width Then
-            PopUpLoc.X = ScreenSize.Width - FormSize.Width
+        If BtnRect.Left + FormSize.Width > ScreenSize.Right Then
+            PopUpLoc.X = ScreenSize.Right - FormSize.Width
         Else
             PopUpLoc.X = BtnRect.Left
         End If
 
         ' Top du controle
-        If BtnRect.Top + FormSize.Height > ScreenSize.Height Then
-            PopUpLoc.Y = ScreenSize.Height - FormSize.Height
+        If BtnRect.Top + FormSize.Height > ScreenSize.Bottom Then
+            PopUpLoc.Y = ScreenSize.Bottom - FormSize.Height
         Else
             PopUpLoc.Y = BtnRect.Top
         End If
@@ -521,6 +521,7 @@ Public Class VSComboBox
         End Get
         Set(ByVal Value As Color)
             _LineColor = Value
+            Me.Invalidate()
         End Set
     End Property
 
@@ -839,6 +840,7 @@ Public Class VSComboBox
             SelectFirstItem()
         End Try
         If SelectedValue Is Nothing Then SelectFirstItem()
+        Return Object.Equals(SelectedValue, Value)
     End Function
 
     ' Sélectionner le premier élement
@@ -1103,6 +1105,7 @@ Public Class VSComboBox
                 ' Draw a rectangle
                 myPen = New Pen(Color.Black, 1.0F)
                 g.DrawRectangle(myPen, _LbtnBounds)
+                myPen.Dispose()
             Else
                 If _LbtnClic Then _ColorMan.DrawButtonHighlight(g, _LbtnBounds, False, VSColorManager.HighlightMode.Pushed)
 
@@ -1120,6 +1123,7 @@ Public Class VSComboBox
                 ' Draw a rectangle
                 myPen = New Pen(Color.Black, 1.0F)
                 g.DrawRectangle(myPen, _RbtnBounds)
+                myPen.Dispose()
             Else
                 If _RbtnClic Then _ColorMan.DrawButtonHighlight(g, _RbtnBounds, False, VSColorManager.HighlightMode.Pushed)
 
@@ -1156,6 +1160,7 @@ Public Class VSComboBox
 
         ' Draw Buttons
         Me.f_DrawButtons(pe.Graphics)
+        MyBase.OnPaint(pe)
 
     End Sub
 
@@ -1163,6 +1168,7 @@ Public Class VSComboBox
     ''' Layout is recomputed in OnPaint, so a resize only needs a repaint.
     ''' </summary>
     Protected Overrides Sub OnResize(ByVal e As EventArgs)
+        MyBase.OnResize(e)
         Me.Invalidate()
     End Sub
 

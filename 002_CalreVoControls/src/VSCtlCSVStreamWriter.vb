@@ -97,10 +97,10 @@ Public Class VSCtlCSVStreamWriter
         _Row.Add(Value.ToString)
     End Sub
     Sub AddValue(ByVal Value As Decimal)
-        _Row.Add(Value.ToString(_CultureInfo))
+        AddValue(Value.ToString(_CultureInfo))
     End Sub
     Sub AddValue(ByVal Value As Double)
-        _Row.Add(Value.ToString(_CultureInfo))
+        AddValue(Value.ToString(_CultureInfo))
     End Sub
     Sub AddValue(ByVal Value As Boolean)
         _Row.Add(Value.ToString)
@@ -118,9 +118,9 @@ Public Class VSCtlCSVStreamWriter
     End Sub
     Sub AddValue(ByVal Value As String)
 
-        ' A value containing the separator or starting with a quote is quoted, with inner quotes
-        ' doubled: a"b;c becomes "a""b;c".
-        If Value.Contains(_Separator) OrElse (Value.StartsWith(Chr(34)) AndAlso Value.StartsWith(Chr(34))) Then
+        ' A value containing the separator or a line break, or starting with a quote, is quoted,
+        ' with inner quotes doubled: a"b;c becomes "a""b;c".
+        If Value.Contains(_Separator) OrElse Value.Contains(vbLf) OrElse Value.Contains(vbCr) OrElse (Value.StartsWith(Chr(34)) AndAlso Value.StartsWith(Chr(34))) Then
             _Row.Add(Chr(34) & Value.Replace(Chr(34), Chr(34) & Chr(34)) & Chr(34))
         Else
             _Row.Add(Value)

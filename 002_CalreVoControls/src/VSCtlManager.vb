@@ -150,6 +150,7 @@ Public Class VSCtlManager
             If nBoxLeft > 0 Then
                 _ePrint.Graphics.DrawLine(nLinePen, nPAfter, nPBefore)
             End If
+            nLinePen.Dispose()
         End If
         ' Impression du symbole :
         If p_TextBox.LabelText.Length > 0 Then
@@ -179,6 +180,7 @@ Public Class VSCtlManager
         _ePrint.Graphics.DrawString(p_TextBox.Text, p_TextBox.Font, nBrush, rLabel, eStringFormat)
         ' Libère les ressources graphiques !!!
         nBrush.Dispose()
+        eStringFormat.Dispose()
     End Sub
 
     Public Sub Imprimer_Controle_VSDataDateTimeBox(ByVal p_DateTimeBox As VSDateTimeBox, ByVal p_Origine As Point)
@@ -223,6 +225,7 @@ Public Class VSCtlManager
             If nBoxLeft > 0 Then
                 _ePrint.Graphics.DrawLine(nLinePen, nPAfter, nPBefore)
             End If
+            nLinePen.Dispose()
         End If
         ' Impression du symbole :
         If p_DateTimeBox.LabelText.Length > 0 Then
@@ -235,6 +238,8 @@ Public Class VSCtlManager
         End If
         'Si il y a une errreur sur la date, cela peut être due à une valeur = ""
         If p_DateTimeBox.IsNullDate = True Then
+            nBrush.Dispose()
+            eStringFormat.Dispose()
             Exit Sub
         End If
 
@@ -267,6 +272,7 @@ Public Class VSCtlManager
         _ePrint.Graphics.DrawString(sTexte, p_DateTimeBox.Font, nBrush, rLabel, eStringFormat)
         ' Libère les ressources graphiques !!!
         nBrush.Dispose()
+        eStringFormat.Dispose()
     End Sub
 
     Public Sub Imprimer_Controle_VSDataComboBox(ByVal p_ComboBox As VSComboBox, ByVal p_Origine As Point)
@@ -310,6 +316,7 @@ Public Class VSCtlManager
             If nBoxLeft > 0 Then
                 _ePrint.Graphics.DrawLine(nLinePen, nPAfter, nPBefore)
             End If
+            nLinePen.Dispose()
         End If
         ' Impression du symbole :
         If p_ComboBox.LabelText.Length > 0 Then
@@ -333,6 +340,7 @@ Public Class VSCtlManager
         _ePrint.Graphics.DrawString(CStr(p_ComboBox.SelectedDisplayMember), p_ComboBox.Font, nBrush, rLabel, eStringFormat)
         ' Libère les ressources graphiques !!!
         nBrush.Dispose()
+        eStringFormat.Dispose()
     End Sub
 
     Public Sub Imprimer_Controle_VSDataCheckBox(ByVal p_CheckBox As VSCheckBox, ByVal p_Origine As Point)
@@ -379,10 +387,12 @@ Public Class VSCtlManager
             nPBefore = New Point(nPAfter.X + rLabel.Width, nPAfter.Y) ' Point droit
             nLinePen = New Pen(nBrush)
             _ePrint.Graphics.DrawLine(nLinePen, nPAfter, nPBefore)
+            nLinePen.Dispose()
         End If
 
         ' Libère les ressources graphiques !!!
         nBrush.Dispose()
+        eStringFormat.Dispose()
     End Sub
 
     ''' <summary>

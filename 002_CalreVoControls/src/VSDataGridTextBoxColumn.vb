@@ -55,9 +55,9 @@ Public Class VSDataGridTextBoxColumn
     Private _MinDate As Date
     Private _GrayBrush As SolidBrush
 
-    Public Sub Dispose()
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
 
-        MyBase.Dispose()
+        MyBase.Dispose(disposing)
 
         Try
             Me._GrayBrush.Dispose()
@@ -118,6 +118,7 @@ Public Class VSDataGridTextBoxColumn
         End Get
         Set(ByVal Value As eTextBoxColumnType)
             Me._ColumnType = Value
+            Me._FormatLoaded = False
         End Set
     End Property
 
@@ -182,6 +183,7 @@ Public Class VSDataGridTextBoxColumn
             Else
                 Me._DecimalDigits = 0
             End If
+            Me._FormatLoaded = False
 
         End Set
     End Property
@@ -500,10 +502,10 @@ Public Class VSDataGridTextBoxColumn
 
         If IsNumeric(Value) Then
 
-            Dim l_Value As Integer
+            Dim l_Value As Long
             ' CType rounds fractional text to the nearest integer, with halves going to even,
             ' so "2.5" shows as 2.
-            l_Value = CType(Value, Integer)
+            l_Value = CType(Value, Long)
             ' Only ZeroYesHide blanks a zero. With ZeroYesGray the zero is still formatted and
             ' shown, and the grey comes from the brush chosen in f_Get_ForeColor_Integer.
             If l_Value = 0 AndAlso Me._ZeroValue = eTextBoxZero.ZeroYesHide Then
@@ -600,8 +602,8 @@ Public Class VSDataGridTextBoxColumn
 
             If IsNumeric(Value) Then
 
-                Dim l_Value As Integer
-                l_Value = CType(Value, Integer)
+                Dim l_Value As Long
+                l_Value = CType(Value, Long)
                 If l_Value = 0 Then
                     Return Me._GrayBrush
                 Else
@@ -778,6 +780,8 @@ Public Class VSDataGridTextBoxColumn
         End With
 
         g.DrawString(l_HeaderString.ToString, p_HeaderFont, l_HeaderBrush, p_HeaderBounds, l_HeaderFormat)
+        l_HeaderBrush.Dispose()
+        l_HeaderFormat.Dispose()
 
     End Sub
 
@@ -812,6 +816,8 @@ Public Class VSDataGridTextBoxColumn
             Me.f_DrawCell(g, e, p_CellBounds, p_CellValue)
         End If
         If e.TextFont IsNot Me.DataGridTableStyle.DataGrid.Font Then e.TextFont.Dispose()
+        l_BackBrush.Dispose()
+        l_ForeBrush.Dispose()
 
     End Sub
 

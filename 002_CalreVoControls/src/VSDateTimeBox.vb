@@ -477,11 +477,11 @@ Public Class VSDateTimeBox
         End Get
         Set(ByVal Value As Boolean)
             _DayNameVisible = Value
-            Me.Invalidate()
+            f_Afficher_Date()
         End Set
     End Property
 
-    <Category("Box"), DefaultValue(False), Description("Indique si le bouton de picker des heures est visible.")> _
+    <Category("Box"), DefaultValue(True), Description("Indique si le bouton de picker des heures est visible.")> _
     Public Property TimeBtnVisible() As Boolean
         Get
             Return _TimeBtnVisible
@@ -829,12 +829,14 @@ Public Class VSDateTimeBox
         _LabelFormat.Alignment = _LabelAlignment
         _LabelFormat.LineAlignment = StringAlignment.Center
         g.DrawString(_LabelText, _LabelFont, txt_brush, r, _LabelFormat)
+        txt_brush.Dispose()
 
         If _LabelUnderline Then
             Dim p1 As New Point(0, Me.Height - 1)
             Dim p2 As New Point(r.Width, Me.Height - 1)
             Dim line_pen As New Pen(_LineColor)
             g.DrawLine(line_pen, p1, p2)
+            line_pen.Dispose()
         End If
     End Sub
 
@@ -843,7 +845,7 @@ Public Class VSDateTimeBox
         Dim r As New Rectangle
 
         ' Nothing is drawn for a null date or when the day name is hidden.
-        If _DayNameText.Length = 0 Then Exit Sub
+        If _DayNameText.Length = 0 Then txt_brush.Dispose() : Exit Sub
 
         r.Width = Convert.ToInt32(Math.Ceiling(g.MeasureString(_DayNameText, Me.Font).Width))
         If _BoxDataType = eDateTimeBoxDataType.Time Then
@@ -858,6 +860,7 @@ Public Class VSDateTimeBox
         _LabelFormat.Alignment = StringAlignment.Far
         _LabelFormat.LineAlignment = StringAlignment.Near
         g.DrawString(_DayNameText, Me.Font, txt_brush, r, _LabelFormat)
+        txt_brush.Dispose()
     End Sub
 
     ''' <summary>
@@ -905,6 +908,7 @@ Public Class VSDateTimeBox
             If _DateBtnImage Is Nothing Then
                 myPen = New Pen(Color.Black, 1)
                 g.DrawRectangle(myPen, _DateBtnBounds)
+                myPen.Dispose()
             Else
                 If _DateBtnClic Then
                     _ColorMan.DrawButtonHighlight(g, _DateBtnBounds, False, VSColorManager.HighlightMode.Pushed)
@@ -922,6 +926,7 @@ Public Class VSDateTimeBox
             If _TimeBtnImage Is Nothing Then
                 myPen = New Pen(Color.Black, 1)
                 g.DrawRectangle(myPen, _TimeBtnBounds)
+                myPen.Dispose()
             Else
                 If _TimeBtnClic Then
                     _ColorMan.DrawButtonHighlight(g, _TimeBtnBounds, False, VSColorManager.HighlightMode.Pushed)
@@ -1111,8 +1116,8 @@ Public Class VSDateTimeBox
         Else
             'parcours des plages et creation du menu
             For Each p In _Plages
-                ' Separators go only between slots.
-                If bLine Then
+                ' Separators go only between entries, so a slot wholly before the reference adds none.
+                If bLine And cms_Heure.Items.Count > 0 AndAlso TypeOf cms_Heure.Items(cms_Heure.Items.Count - 1) Is ToolStripMenuItem Then
                     cms_Heure.Items.Add("-")
                 End If
                 bLine = True
@@ -1120,10 +1125,12 @@ Public Class VSDateTimeBox
             Next
         End If
 
-        ' Because separators only go between slots, the first and last entries are menu items.
-        ' At least one entry must exist here.
-        Me._First_cms_Item = CType(cms_Heure.Items(0), ToolStripMenuItem)
-        Me._Last_cms_Item = CType(cms_Heure.Items(cms_Heure.Items.Count - 1), ToolStripMenuItem)
+        ' Because separators only go after an entry, the first entry is a menu item. When every
+        ' time lies before the reference, the list is empty and neither is set.
+        If cms_Heure.Items.Count > 0 Then
+            Me._First_cms_Item = CType(cms_Heure.Items(0), ToolStripMenuItem)
+            Me._Last_cms_Item = TryCast(cms_Heure.Items(cms_Heure.Items.Count - 1), ToolStripMenuItem)
+        End If
 
         'gestion de l'affichage du menu
         If Me._blnAfficheEcart Then
@@ -1522,6 +1529,7 @@ Public Class VSDateTimeBox
     End Sub
 
     Protected Overrides Sub OnResize(ByVal e As EventArgs)
+        MyBase.OnResize(e)
         Me.Invalidate()
     End Sub
 
@@ -1578,7 +1586,7 @@ Public Class VSDateTimeBox
 
         Select Case e.KeyValue
             Case Keys.Escape
-                TextBox1.Text = _BoxDate.ToString(_BoxDateFormat)
+                TextBox1.Text = If(_BoxDate.Date = INTERNAL_NULLDATE, "", _BoxDate.ToString(_BoxDateFormat))
                 TextBox1.SelectionLength = 0
                 e.Handled = True
             Case Keys.Enter
@@ -1604,7 +1612,7 @@ Public Class VSDateTimeBox
 
         Select Case e.KeyValue
             Case Keys.Escape
-                TextBox2.Text = _BoxDate.ToString(_BoxTimeFormat)
+                TextBox2.Text = If(_BoxDate.Date = INTERNAL_NULLDATE And _BoxDataType <> eDateTimeBoxDataType.Time, "", _BoxDate.ToString(_BoxTimeFormat))
                 TextBox2.SelectionLength = 0
                 e.Handled = True
             Case Keys.Enter
@@ -1794,7 +1802,7 @@ Public Class VSDateTimeBox
             Dim bWheelUp As Boolean = (e.Delta > 0)
             'récupérer les items en high et en low du DisplayRectangle
             Dim topItem As ToolStripItem = m_cms.GetItemAt(m_cms.DisplayRectangle.Left, m_cms.DisplayRectangle.Top + m_cms.Padding.Top)
-            Dim bottomItem As ToolStripItem = m_cms.GetItemAt(m_cms.DisplayRectangle.Left, m_cms.DisplayRectangle.Bottom + m_cms.Padding.Bottom)
+            Dim bottomItem As ToolStripItem = m_cms.GetItemAt(m_cms.DisplayRectangle.Left, m_cms.DisplayRectangle.Bottom - m_cms.Padding.Bottom - 1)
             m_cms.Select()
             If bWheelUp Then
                 'sélectionner l'item en haut

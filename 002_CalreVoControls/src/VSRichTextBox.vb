@@ -183,8 +183,10 @@ Public Class VSRichTextBox
     End If
 
     Me.SelectionLength = 0
+    Dim l_Longueur As Integer = Me.TextLength
     Me.SelectedText = l_Texte
-    Me.SelectionStart = l_Start.Length + l_Texte.Length
+    ' The control may keep a line break as one character, so the caret moves by what the text grew.
+    Me.SelectionStart = l_Start.Length + Me.TextLength - l_Longueur
 
     Me.SelectionLength = 0
     Me.ScrollToCaret()
@@ -260,6 +262,8 @@ Public Class VSRichTextBox
       e.HasMorePages = True
     Else
       _charPrint = 0
+      ' After the last page, the control releases the printer information it cached.
+      SendMessage(Me.Handle, EM_FORMATRANGE, IntPtr.Zero, IntPtr.Zero)
     End If
   End Sub
 

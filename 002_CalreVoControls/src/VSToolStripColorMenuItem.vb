@@ -63,7 +63,7 @@ Public Class VSToolStripColorMenuItem : Inherits ToolStripMenuItem
         ' Centers the text vertically with integer division. For example, height 22 and font
         ' height 13 give y = 4.
         r.Y = (Me.Height - Me.Font.Height) \ 2
-        r.Width = Me.Width - 24
+        r.Width = Me.Width - r.X
         r.Height = Me.Font.Height
         Using br As New SolidBrush(Me.ForeColor)
             pe.Graphics.DrawString(Me.Text, Me.Font, br, r, _Format)

@@ -72,6 +72,8 @@ Public Class VSToolStripColorPickerButton : Inherits System.Windows.Forms.ToolSt
     ''' IsHorizontal, RowCount or ColumnCount show only after this is called again.
     ''' </summary>
     Public Sub InitializeColorPicker()
+        ' The drop-down of a previous call is released with its swatches.
+        If _DropDownControl IsNot Nothing Then _DropDownControl.Dispose()
         _DropDownControl = New Windows.Forms.ToolStripDropDown()
         If _IsHorizontal Then
             ' A count below 2, including zero or a negative value, gives a plain stack with

@@ -120,7 +120,7 @@ Partial Public Class VsFlagsCheckBoxes
 
     <System.ComponentModel.Category("Box"), _
       System.ComponentModel.Description("Position gauche de la partie 'boite' du controle."), _
-      System.ComponentModel.DefaultValue(-1)> _
+      System.ComponentModel.DefaultValue(100)> _
    Public Property BoxLeft() As Integer
         Get
             Return Me._BoxLeft
@@ -317,6 +317,9 @@ Partial Public Class VsFlagsCheckBoxes
 
     Public Sub Clear()
 
+        For i As Integer = Me.Controls.Count - 1 To 0 Step -1
+            Me.Controls(i).Dispose()
+        Next
         Me.Controls.Clear()
         _tabChecks.Clear()
         ' Resetting the count makes the next Add start again at TabIndex 0 and, by default, at bit
@@ -393,6 +396,7 @@ Partial Public Class VsFlagsCheckBoxes
         f_Init_ScaleFactor()
         f_SetButtonsBounds()
         f_DrawLabel(pe.Graphics)
+        MyBase.OnPaint(pe)
 
     End Sub
 

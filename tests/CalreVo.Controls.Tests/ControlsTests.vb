@@ -76,6 +76,20 @@ Public Class ControlsTests
         l_Box.BoxDataType = eDateTimeBoxDataType.Heure
         l_Box.BoxTime = #1/1/2000 10:30:00 AM#
         Assert.Equal(New TimeSpan(10, 30, 0), l_Box.BoxTime.TimeOfDay)
+        l_Box.TimeBtnVisible = False
+        Assert.True(ComponentModel.TypeDescriptor.GetProperties(l_Box)("TimeBtnVisible").ShouldSerializeValue(l_Box))
+    End Sub
+
+    <Fact>
+    Public Sub DateTimeBox_TimeList_LeavesOutTheSlotsBeforeItsReference()
+        Dim l_Reference As New VSDateTimeBox With {.BoxDataType = eDateTimeBoxDataType.DateTime, .BoxDate = #3/4/2024 2:00:00 PM#}
+        Dim l_Box As New VSDateTimeBox With {.BoxDataType = eDateTimeBoxDataType.DateTime, .BoxDate = #3/4/2024#, .Controle_Reference = l_Reference}
+        l_Box.AddPlage(New VSTimeSlot With {.FromTime = New TimeSpan(8, 0, 0), .ToTime = New TimeSpan(10, 0, 0)})
+        l_Box.AddPlage(New VSTimeSlot With {.FromTime = New TimeSpan(15, 0, 0), .ToTime = New TimeSpan(16, 0, 0)})
+        Dim l_Menu As ContextMenuStrip = CType(GetType(VSDateTimeBox).GetProperty("cms_Heure", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(l_Box), ContextMenuStrip)
+        GetType(VSDateTimeBox).GetMethod("MenuContextuel_Heure_Construire", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l_Box, {l_Menu, New ComponentModel.CancelEventArgs})
+        Assert.IsType(Of ToolStripMenuItem)(l_Menu.Items(0))
+        Assert.StartsWith("15:00", l_Menu.Items(0).Text)
     End Sub
 
     <Fact>
@@ -85,6 +99,24 @@ Public Class ControlsTests
         l_Pad.AppendText("deux", True)
         Assert.StartsWith("un", l_Pad.BoxText)
         Assert.EndsWith("deux", l_Pad.BoxText)
+    End Sub
+
+    <Fact>
+    Public Sub ColorPad_Dispose_ReleasesTheControl()
+        Dim l_Pad As New VSColorPad
+        Dim l_Disposed As Boolean = False
+        AddHandler l_Pad.Disposed, Sub() l_Disposed = True
+        l_Pad.Dispose()
+        Assert.True(l_Disposed)
+    End Sub
+
+    <Fact>
+    Public Sub ComboBox_RaisesResize()
+        Dim l_Box As New VSComboBox
+        Dim l_Resized As Boolean = False
+        AddHandler l_Box.Resize, Sub() l_Resized = True
+        l_Box.Width += 40
+        Assert.True(l_Resized)
     End Sub
 
     <Fact>
@@ -122,6 +154,11 @@ Public Class ControlsTests
         l_Item.AreaIndex = 5
         Assert.Equal(CByte(1), l_Item.AreaIndex)
         Assert.True(InkCount(Sub(g) l_Item.Area(0).Draw(g, New Size(200, 22))) > 0)
+
+        ' Text in white on a white box leaves no ink.
+        Dim l_Labels As New VS5LabelsBaseBox With {.Rect = New Rectangle(0, 0, 200, 40), .BackColor = Color.White, .BorderColor = Color.White, .ForeColor = Color.White}
+        l_Labels(0) = "Texte"
+        Assert.Equal(0, InkCount(AddressOf l_Labels.Draw))
     End Sub
 
     <Fact>
@@ -135,6 +172,7 @@ Public Class ControlsTests
 
         Assert.Equal(0, InkCount(Sub(g) l_Column.PrintCell(g, l_Bounds, 0, 0)))
         Assert.True(InkCount(Sub(g) l_Column.PrintCell(g, l_Bounds, 5, 0)) > 0)
+        Assert.True(InkCount(Sub(g) l_Column.PrintCell(g, l_Bounds, 5000000000L, 0)) > 0)
 
         Dim l_Rows As New List(Of Integer)
         AddHandler l_Column.CellFormat, Sub(s, e)
@@ -159,8 +197,9 @@ Public Class ControlsTests
 
         l_Csv = New VSCtlCSVStreamWriter(l_Path, ",")
         l_Csv.AddValue(CObj(10.5))
+        l_Csv.AddValue(CObj("ligne" & vbCrLf & "suite"))
         l_Csv.Close()
-        Assert.Equal({"10.5"}, File.ReadAllLines(l_Path))
+        Assert.Equal("10.5,""ligne" & vbCrLf & "suite""" & Environment.NewLine, File.ReadAllText(l_Path))
         File.Delete(l_Path)
     End Sub
 
