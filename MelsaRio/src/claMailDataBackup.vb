@@ -101,7 +101,7 @@ Public Class claMailDataBackup
                     Case Is = "id"
                         ' Identifier 7 becomes "07", giving "Configuration : 07" with the default
                         ' text.
-                        Return Me._oBag.Localisation.GetText(0, "_#0089", "Configuration : %1", Format(Me._oConfiguration.Identifiant, "00"))
+                        Return Me._oBag.Localisation.GetText(e_sLoc.Tous, "_#0089", "Configuration : %1", Format(Me._oConfiguration.Identifiant, "00"))
                     Case Is = "description"
                         Return Me._oConfiguration.Description
                     Case Is = "serveur"

@@ -93,7 +93,7 @@ Public Class claSauvegarde
             If _oConnection.State = ConnectionState.Open Then
                 If _oConfiguration IsNot Nothing Then
 
-                    _oBag.Journal.Ajoute_Evenement(2, _oConfiguration.Identifiant, _oBag.Localisation.GetText(e_sLoc.Tous, "_#0097", "Lancement de la sauvegarde vers : %1", {_oConfiguration.Repertoire_Destination}), _oBag.Localisation.GetText(e_sLoc.Tous, "_#0089", "Configuration : %1", {Format(_oConfiguration.Identifiant, "00")}), "0000", e_NiveauLog.Evenement)
+                    _oBag.Journal.Ajoute_Evenement(e_SectionsLogs.Sauvegarde, _oConfiguration.Identifiant, _oBag.Localisation.GetText(e_sLoc.Tous, "_#0097", "Lancement de la sauvegarde vers : %1", {_oConfiguration.Repertoire_Destination}), _oBag.Localisation.GetText(e_sLoc.Tous, "_#0089", "Configuration : %1", {Format(_oConfiguration.Identifiant, "00")}), "0000", e_NiveauLog.Evenement)
 
                     'La premiere base d'abord qui est DOC il faut dabord sauvegarde de manière complete en changeant les droits en premiers
                     Select Case _oConfiguration.Logiciel
@@ -195,13 +195,13 @@ Public Class claSauvegarde
                     End Using
 
                     If p_blnImmediate Then
-                        _oBag.Journal.Ajoute_Evenement(2, _oConfiguration.Identifiant, _oBag.Localisation.GetText(e_sLoc.Tous, "_#0147", "Sauvegarde ponctuelle de la base terminée avec succès", {}), _oBag.Localisation.GetText(e_sLoc.Tous, "_#0089", "Configuration : %1", {Format(_oConfiguration.Identifiant, "00")}), "0000", e_NiveauLog.Succes)
+                        _oBag.Journal.Ajoute_Evenement(e_SectionsLogs.Sauvegarde, _oConfiguration.Identifiant, _oBag.Localisation.GetText(e_sLoc.Tous, "_#0147", "Sauvegarde ponctuelle de la base terminée avec succès", {}), _oBag.Localisation.GetText(e_sLoc.Tous, "_#0089", "Configuration : %1", {Format(_oConfiguration.Identifiant, "00")}), "0000", e_NiveauLog.Succes)
                     Else
-                        _oBag.Journal.Ajoute_Evenement(2, _oConfiguration.Identifiant, _oBag.Localisation.GetText(e_sLoc.Tous, "_#0098", "Sauvegarde de la base terminée avec succès", {}), _oBag.Localisation.GetText(e_sLoc.Tous, "_#0089", "Configuration : %1", {Format(_oConfiguration.Identifiant, "00")}), "0000", e_NiveauLog.Succes)
+                        _oBag.Journal.Ajoute_Evenement(e_SectionsLogs.Sauvegarde, _oConfiguration.Identifiant, _oBag.Localisation.GetText(e_sLoc.Tous, "_#0098", "Sauvegarde de la base terminée avec succès", {}), _oBag.Localisation.GetText(e_sLoc.Tous, "_#0089", "Configuration : %1", {Format(_oConfiguration.Identifiant, "00")}), "0000", e_NiveauLog.Succes)
                     End If
 
                 Else
-                    _oBag.Journal.Ajoute_Evenement(1, 0, _oBag.Localisation.GetText(e_sLoc.Tous, "_#0099", "Aucune configuration trouvée", {}), _oBag.getTextEnumeration(e_SectionsLogs.Sauvegarde, False), "0100", e_NiveauLog.Erreur)
+                    _oBag.Journal.Ajoute_Evenement(e_SectionsLogs.Application, 0, _oBag.Localisation.GetText(e_sLoc.Tous, "_#0099", "Aucune configuration trouvée", {}), _oBag.getTextEnumeration(e_SectionsLogs.Sauvegarde, False), "0100", e_NiveauLog.Erreur)
                     Return False
                 End If
             Else
@@ -209,7 +209,7 @@ Public Class claSauvegarde
             End If
 
         Catch ex As Exception
-            _oBag.Journal.Ajoute_Evenement(2, _oConfiguration.Identifiant, _oBag.Localisation.GetText(e_sLoc.Tous, "_#0100", "Erreur lors de la sauvegarde : %1", {ex.Message}), _oBag.Localisation.GetText(e_sLoc.Tous, "_#0089", "Configuration : %1", {Format(_oConfiguration.Identifiant, "00")}), "0000", e_NiveauLog.Erreur)
+            _oBag.Journal.Ajoute_Evenement(e_SectionsLogs.Sauvegarde, _oConfiguration.Identifiant, _oBag.Localisation.GetText(e_sLoc.Tous, "_#0100", "Erreur lors de la sauvegarde : %1", {ex.Message}), _oBag.Localisation.GetText(e_sLoc.Tous, "_#0089", "Configuration : %1", {Format(_oConfiguration.Identifiant, "00")}), "0000", e_NiveauLog.Erreur)
             Return False
         End Try
 

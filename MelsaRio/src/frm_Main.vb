@@ -25,39 +25,39 @@ Public Class frm_Main
 
         Dim oStyle As New DataGridTableStyle With {.MappingName = GetType(claConfiguration).Name}
         oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(0) With {.MappingName = "Identifiant", .HeaderText = "N°", .Width = 40, .ColumnType = eTextBoxColumnType.Integer})
-        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(1) With {.MappingName = "Description", .HeaderText = _oBag.Localisation.GetText(0, "_#0037", "Description"), .Width = 200})
-        col_Logiciel = New VSDataGridTextBoxColumn(2) With {.MappingName = "Logiciel", .HeaderText = _oBag.Localisation.GetText(0, "_#0039", "Logiciel"), .Width = 100}
+        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(1) With {.MappingName = "Description", .HeaderText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0037", "Description"), .Width = 200})
+        col_Logiciel = New VSDataGridTextBoxColumn(2) With {.MappingName = "Logiciel", .HeaderText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0039", "Logiciel"), .Width = 100}
         oStyle.GridColumnStyles.Add(col_Logiciel)
-        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(3) With {.MappingName = "Serveur", .HeaderText = _oBag.Localisation.GetText(0, "_#0040", "Serveur/Instance"), .Width = 140})
-        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(4) With {.MappingName = "Base", .HeaderText = _oBag.Localisation.GetText(0, "_#0038", "Base"), .Width = 110})
-        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(5) With {.MappingName = "Repertoire_Destination", .HeaderText = _oBag.Localisation.GetText(0, "_#0052", "Répertoire de sauvegarde"), .Width = 180})
-        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(6) With {.MappingName = "Heure_Planification", .HeaderText = _oBag.Localisation.GetText(0, "_#0055", "Heure"), .Width = 50, .Format = "HH:mm", .ColumnType = eTextBoxColumnType.Date})
-        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(7) With {.MappingName = "Planification_Active", .HeaderText = _oBag.Localisation.GetText(0, "_#0056", "Planification Active"), .Width = 60, .ColumnType = eTextBoxColumnType.Boolean})
+        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(3) With {.MappingName = "Serveur", .HeaderText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0040", "Serveur/Instance"), .Width = 140})
+        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(4) With {.MappingName = "Base", .HeaderText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0038", "Base"), .Width = 110})
+        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(5) With {.MappingName = "Repertoire_Destination", .HeaderText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0052", "Répertoire de sauvegarde"), .Width = 180})
+        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(6) With {.MappingName = "Heure_Planification", .HeaderText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0055", "Heure"), .Width = 50, .Format = "HH:mm", .ColumnType = eTextBoxColumnType.Date})
+        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(7) With {.MappingName = "Planification_Active", .HeaderText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0056", "Planification Active"), .Width = 60, .ColumnType = eTextBoxColumnType.Boolean})
         grd_Configurations.TableStyles.Add(oStyle)
 
         oStyle = New DataGridTableStyle With {.MappingName = "Evenements"}
         col_Niveau = New VSDataGridTextBoxColumn(0) With {.MappingName = "Niveau", .HeaderText = "", .Width = 20, .ImageList = img_Niveaux}
         oStyle.GridColumnStyles.Add(col_Niveau)
-        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(1) With {.MappingName = "DateHeure", .HeaderText = _oBag.Localisation.GetText(0, "_#0109", "Date de l'évènement"), .Width = 130, .Format = "g", .ColumnType = eTextBoxColumnType.Date})
-        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(2) With {.MappingName = "Origine", .HeaderText = _oBag.Localisation.GetText(0, "_#0084", "Source"), .Width = 150})
-        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(3) With {.MappingName = "Premiere_ligne", .HeaderText = _oBag.Localisation.GetText(0, "_#0037", "Description"), .Width = 500})
+        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(1) With {.MappingName = "DateHeure", .HeaderText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0109", "Date de l'évènement"), .Width = 130, .Format = "g", .ColumnType = eTextBoxColumnType.Date})
+        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(2) With {.MappingName = "Origine", .HeaderText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0084", "Source"), .Width = 150})
+        oStyle.GridColumnStyles.Add(New VSDataGridTextBoxColumn(3) With {.MappingName = "Premiere_ligne", .HeaderText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0037", "Description"), .Width = 500})
         grd_Journal.TableStyles.Add(oStyle)
 
         f_Rafraichir()
     End Sub
 
     Private Sub Formulaire_Localiser()
-        btn_Nouveau.Text = _oBag.Localisation.GetText(0, "_#0059", "Nouvelle")
-        btn_Dupliquer.Text = _oBag.Localisation.GetText(0, "_#0060", "Dupliquer")
-        btn_Consulter.Text = _oBag.Localisation.GetText(0, "_#0034", "Consultation")
-        btn_Modifier.Text = _oBag.Localisation.GetText(0, "_#0035", "Modification")
-        btn_Supprimer.Text = _oBag.Localisation.GetText(0, "_#0036", "Suppression")
-        btn_SauvegardeImmediate.Text = _oBag.Localisation.GetText(0, "_#0061", "Sauvegarde ponctuelle")
-        btn_Preferences.Text = _oBag.Localisation.GetText(0, "_#0066", "Préférences")
-        btn_EffacerJournal.Text = _oBag.Localisation.GetText(0, "_#0062", "Effacer le journal")
-        btn_Quitter.Text = _oBag.Localisation.GetText(0, "_#0063", "Quitter")
-        grd_Configurations.CaptionText = _oBag.Localisation.GetText(0, "_#0064", "Configurations")
-        grd_Journal.CaptionText = _oBag.Localisation.GetText(0, "_#0065", "Journal")
+        btn_Nouveau.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0059", "Nouvelle")
+        btn_Dupliquer.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0060", "Dupliquer")
+        btn_Consulter.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0034", "Consultation")
+        btn_Modifier.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0035", "Modification")
+        btn_Supprimer.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0036", "Suppression")
+        btn_SauvegardeImmediate.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0061", "Sauvegarde ponctuelle")
+        btn_Preferences.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0066", "Préférences")
+        btn_EffacerJournal.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0062", "Effacer le journal")
+        btn_Quitter.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0063", "Quitter")
+        grd_Configurations.CaptionText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0064", "Configurations")
+        grd_Journal.CaptionText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0065", "Journal")
     End Sub
 
     ''' <summary>
@@ -124,9 +124,9 @@ Public Class frm_Main
             Dim blnSucces As Boolean = _oBag.Sauvegarde(intId, True, dlg.SelectedPath)
             Me.Cursor = Cursors.Default
             If blnSucces Then
-                MsgBox(_oBag.Localisation.GetText(0, "_#0147", "Sauvegarde ponctuelle de la base terminée avec succès"), MsgBoxStyle.Information, btn_SauvegardeImmediate.Text)
+                MsgBox(_oBag.Localisation.GetText(e_sLoc.Tous, "_#0147", "Sauvegarde ponctuelle de la base terminée avec succès"), MsgBoxStyle.Information, btn_SauvegardeImmediate.Text)
             Else
-                MsgBox(_oBag.Localisation.GetText(0, "_#0131", "Une erreur est survenue lors de l'exécution de la sauvegarde, Veuillez lire le journal de la configuration."), MsgBoxStyle.Critical, btn_SauvegardeImmediate.Text)
+                MsgBox(_oBag.Localisation.GetText(e_sLoc.Tous, "_#0131", "Une erreur est survenue lors de l'exécution de la sauvegarde, Veuillez lire le journal de la configuration."), MsgBoxStyle.Critical, btn_SauvegardeImmediate.Text)
             End If
         End Using
         f_Rafraichir()
@@ -142,7 +142,7 @@ Public Class frm_Main
     End Sub
 
     Private Sub btn_EffacerJournal_Click(sender As Object, e As EventArgs) Handles btn_EffacerJournal.Click
-        If MsgBox(_oBag.Localisation.GetText(0, "_#0067", "Effacer tous les évènements du journal ?"), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, btn_EffacerJournal.Text) = MsgBoxResult.Yes Then
+        If MsgBox(_oBag.Localisation.GetText(e_sLoc.Tous, "_#0067", "Effacer tous les évènements du journal ?"), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, btn_EffacerJournal.Text) = MsgBoxResult.Yes Then
             _oBag.Journal.Efface_Journal()
             f_Rafraichir()
         End If

@@ -49,13 +49,13 @@ Public Class frm_Password
 
     Private Sub Formulaire_Localiser()
 
-        txt_MotdePasse.LabelText = _oBag.Localisation.GetText(0, "_#0051", "Mot de passe")
-        txt_ConfirmePass.LabelText = _oBag.Localisation.GetText(0, "_#0133", "Confirmer le mot de passe")
+        txt_MotdePasse.LabelText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0051", "Mot de passe")
+        txt_ConfirmePass.LabelText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0133", "Confirmer le mot de passe")
 
-        btn_Annuler.Text = _oBag.Localisation.GetText(0, "_#0057", "Annuler")
-        btn_Valider.Text = _oBag.Localisation.GetText(0, "_#0058", "Valider")
+        btn_Annuler.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0057", "Annuler")
+        btn_Valider.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0058", "Valider")
 
-        Me.Text = _oBag.Localisation.GetText(0, "_#0134", "Définir le mot de passe")
+        Me.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0134", "Définir le mot de passe")
 
     End Sub
 
@@ -66,7 +66,7 @@ Public Class frm_Password
             Me.Hide()
             Me.DialogResult = Windows.Forms.DialogResult.OK
         Else
-            MsgBox(_oBag.Localisation.GetText(0, "_#0111", "Les mots de passe ne correspondent pas"), MsgBoxStyle.Exclamation)
+            MsgBox(_oBag.Localisation.GetText(e_sLoc.Tous, "_#0111", "Les mots de passe ne correspondent pas"), MsgBoxStyle.Exclamation)
         End If
 
     End Sub

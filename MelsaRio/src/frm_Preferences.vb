@@ -59,7 +59,7 @@ Public Class frm_Preferences
 
         ' If saving fails, only this message is shown; btn_OK_Click still closes the dialog.
         If Not _oBag.Parametres.Sauvegarder() Then
-            MsgBox(_oBag.Localisation.GetText(0,"_#0140", "Erreur lors de l'enregistrement des préférences utilisateur."),MsgBoxStyle.Exclamation)
+            MsgBox(_oBag.Localisation.GetText(e_sLoc.Tous, "_#0140", "Erreur lors de l'enregistrement des préférences utilisateur."),MsgBoxStyle.Exclamation)
         End If
 
     End Sub
@@ -81,24 +81,24 @@ Public Class frm_Preferences
             oMail.DestinataireA = Me.txt_Email_Destinataire.BoxText
             oMail.ServeurSMTP = Me.txt_Email_SMTP.BoxText
             oMail.PortServeurSMTP = Integer.Parse(Me.txt_Port.BoxText)
-            oMail.Titre_Sauvegarde = _oBag.Localisation.GetText(0,"_#0150", "Test envoi de mail")
-            oMail.Objet = _oBag.Localisation.GetText(0,"_#0153", "Volume DataBackup : Test d'envoi de mail")
+            oMail.Titre_Sauvegarde = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0150", "Test envoi de mail")
+            oMail.Objet = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0153", "Volume DataBackup : Test d'envoi de mail")
 
             oMail.ChargeMessage("TestMail", True)
 
             If Not oMail.EnvoieMail Then
 
-                MsgBox(_oBag.Localisation.GetText(0,"_#0151", "Erreur lors de l'envoi du mail de test."), MsgBoxStyle.Exclamation)
+                MsgBox(_oBag.Localisation.GetText(e_sLoc.Tous, "_#0151", "Erreur lors de l'envoi du mail de test."), MsgBoxStyle.Exclamation)
 
             Else
 
-                MsgBox(_oBag.Localisation.GetText(0,"_#0152", "Message envoyé avec succès."), MsgBoxStyle.Exclamation)
+                MsgBox(_oBag.Localisation.GetText(e_sLoc.Tous, "_#0152", "Message envoyé avec succès."), MsgBoxStyle.Exclamation)
 
             End If
 
         Catch ex As Exception
 
-            MsgBox(_oBag.Localisation.GetText(0,"_#0151", "Erreur lors de l'envoi du mail de test."), MsgBoxStyle.Exclamation)
+            MsgBox(_oBag.Localisation.GetText(e_sLoc.Tous, "_#0151", "Erreur lors de l'envoi du mail de test."), MsgBoxStyle.Exclamation)
 
         End Try
 
@@ -128,19 +128,19 @@ Public Class frm_Preferences
 
     Public Sub Formulaire_Localiser()
 
-        Me.chk_EnvoiMail.LabelText = _oBag.Localisation.GetText(0,"_#0132", "Activer l'envoi de mail")
+        Me.chk_EnvoiMail.LabelText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0132", "Activer l'envoi de mail")
 
-        Me.cbo_Langue.LabelText = _oBag.Localisation.GetText(0,"_#0044", "Langue")
-        Me.txt_Email_SMTP.LabelText = _oBag.Localisation.GetText(0,"_#0045", "Serveur SMTP")
-        Me.txt_Port.LabelText = _oBag.Localisation.GetText(0,"_#0167", "Port")
-        Me.txt_Email_Destinataire.LabelText = _oBag.Localisation.GetText(0,"_#0046", "Liste des destinataires")
-        Me.chk_Email_Erreur.LabelText = _oBag.Localisation.GetText(0,"_#0047", "Envoi d'email uniquement pour les sauvegardes en erreur")
-        Me.chk_Secu_Tache_Loguee.LabelText = _oBag.Localisation.GetText(0,"_#0048", "Les tâches planifiées ne s'exécutent que si un utilisateur est logué")
-        Me.btn_OK.Text = _oBag.Localisation.GetText(0,"_#0058", "Valider")
-        Me.Text = _oBag.Localisation.GetText(0,"_#0066", "Préférences")
-        Me.pag_General.Text = _oBag.Localisation.GetText(0,"_#0141", "Général")
-        Me.pag_PosteTravail.Text = _oBag.Localisation.GetText(0, "_#0142", "Poste de travail")
-        Me.btn_TestEmail.Text = _oBag.Localisation.GetText(0,"_#0154", "Envoyer un email de test")
+        Me.cbo_Langue.LabelText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0044", "Langue")
+        Me.txt_Email_SMTP.LabelText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0045", "Serveur SMTP")
+        Me.txt_Port.LabelText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0167", "Port")
+        Me.txt_Email_Destinataire.LabelText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0046", "Liste des destinataires")
+        Me.chk_Email_Erreur.LabelText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0047", "Envoi d'email uniquement pour les sauvegardes en erreur")
+        Me.chk_Secu_Tache_Loguee.LabelText = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0048", "Les tâches planifiées ne s'exécutent que si un utilisateur est logué")
+        Me.btn_OK.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0058", "Valider")
+        Me.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0066", "Préférences")
+        Me.pag_General.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0141", "Général")
+        Me.pag_PosteTravail.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0142", "Poste de travail")
+        Me.btn_TestEmail.Text = _oBag.Localisation.GetText(e_sLoc.Tous, "_#0154", "Envoyer un email de test")
 
     End Sub
 
@@ -183,7 +183,7 @@ Public Class frm_Preferences
 
             ' %1 receives the current checkbox label, so the message always names the option in
             ' the active language.
-            MsgBox(_oBag.Localisation.GetText(0,"_#0124", "Vous devez spécifier un serveur SMTP et une adresse destinataire valide si vous avez coché la case << %1 >>.", Me.chk_EnvoiMail.LabelText),MsgBoxStyle.Critical,_oBag.Localisation.GetText(0,"_#0125", "Contrôle des préférences"))
+            MsgBox(_oBag.Localisation.GetText(e_sLoc.Tous, "_#0124", "Vous devez spécifier un serveur SMTP et une adresse destinataire valide si vous avez coché la case << %1 >>.", Me.chk_EnvoiMail.LabelText),MsgBoxStyle.Critical,_oBag.Localisation.GetText(e_sLoc.Tous, "_#0125", "Contrôle des préférences"))
 
         End If
 

@@ -81,12 +81,12 @@ Public Class frm_VisuJournal
         Me.txt_Origine.ReadOnly = True
     End Sub
     Private Sub Formulaire_Localiser()
-        Me.Text = Me._oBag.Localisation.GetText(0, "_#0107", "Détail de l'évènement")
-        Me.txt_Code.LabelText = Me._oBag.Localisation.GetText(0, "_#0108", "Code erreur")
-        Me.txt_DateHeure.LabelText = Me._oBag.Localisation.GetText(0, "_#0109", "Date de l'évènement")
-        Me.txt_Niveau.LabelText = Me._oBag.Localisation.GetText(0, "_#0081", "Niveau")
-        Me.txt_Origine.LabelText = Me._oBag.Localisation.GetText(0, "_#0084", "Source")
-        Me.btn_OK.Text = Me._oBag.Localisation.GetText(0, "_#0110", "Fermer")
+        Me.Text = Me._oBag.Localisation.GetText(e_sLoc.Tous, "_#0107", "Détail de l'évènement")
+        Me.txt_Code.LabelText = Me._oBag.Localisation.GetText(e_sLoc.Tous, "_#0108", "Code erreur")
+        Me.txt_DateHeure.LabelText = Me._oBag.Localisation.GetText(e_sLoc.Tous, "_#0109", "Date de l'évènement")
+        Me.txt_Niveau.LabelText = Me._oBag.Localisation.GetText(e_sLoc.Tous, "_#0081", "Niveau")
+        Me.txt_Origine.LabelText = Me._oBag.Localisation.GetText(e_sLoc.Tous, "_#0084", "Source")
+        Me.btn_OK.Text = Me._oBag.Localisation.GetText(e_sLoc.Tous, "_#0110", "Fermer")
     End Sub
 
     Private Sub btn_OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_OK.Click

@@ -44,7 +44,7 @@ Public Class MelsaRioTests
     Public Sub Start_LogsItsEvents_AndTheJournalKeepsThemForTheNextRun()
         Dim oBag As New claBag
         Assert.True(oBag.Journal.ChargeJournal())
-        oBag.Journal.Ajoute_Evenement(1, "Démarrage de l'application")
+        oBag.Journal.Ajoute_Evenement(e_SectionsLogs.Application, "Démarrage de l'application")
         Dim frm As New frm_Main(oBag)
         frm.Formulaire_Configurer()
         frm.Dispose()
@@ -81,7 +81,7 @@ Public Class MelsaRioTests
         Directory.CreateDirectory(strAutre)
         oBag = New claBag
         oBag.Journal.ChargeJournal(strAutre, "Autre.log")
-        oBag.Journal.Ajoute_Evenement(2, 5, "Événement de la configuration 5")
+        oBag.Journal.Ajoute_Evenement(e_SectionsLogs.Sauvegarde, 5, "Événement de la configuration 5")
         oBag.Journal.Sauvegarde()
         oBag = New claBag
         oBag.Journal.ChargeJournal(strAutre, "Autre.log")
@@ -125,9 +125,9 @@ Public Class MelsaRioTests
             oBag = New claBag
             ' As Main does at start.
             Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(oBag.Localisation.Language)
-            Assert.Equal("Configuration: 07", oBag.Localisation.GetText(0, "_#0089", "?", "07"))
+            Assert.Equal("Configuration: 07", oBag.Localisation.GetText(e_sLoc.Tous, "_#0089", "?", "07"))
             Assert.Equal("Tuesday", oBag.getTextEnumeration(e_Jours.Mardi))
-            Assert.Equal("défaut 5", oBag.Localisation.GetText(0, "_#9999", "défaut %1", 5))
+            Assert.Equal("défaut 5", oBag.Localisation.GetText(e_sLoc.Tous, "_#9999", "défaut %1", 5))
         Finally
             Threading.Thread.CurrentThread.CurrentUICulture = oCulture
         End Try

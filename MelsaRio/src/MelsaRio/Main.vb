@@ -38,7 +38,7 @@ Module Main
             'lancement du journal u au démarrage de l'application
             w_Bag.Journal.ChargeJournal()
 
-            w_Bag.Journal.Ajoute_Evenement(1, w_Bag.Localisation.GetText(0,"_#0112", "Démarrage de l'application"))
+            w_Bag.Journal.Ajoute_Evenement(e_SectionsLogs.Application, w_Bag.Localisation.GetText(e_sLoc.Tous, "_#0112", "Démarrage de l'application"))
 
             ' Any argument means scheduled mode, and no window is shown.
             If args.Length > 0 Then
@@ -68,7 +68,7 @@ Module Main
 
                     Else
                         'erreur
-                        w_Bag.Journal.Ajoute_Evenement(1, w_Bag.Localisation.GetText(0,"_#0115", "Erreur dans les paramètres"))
+                        w_Bag.Journal.Ajoute_Evenement(e_SectionsLogs.Application, w_Bag.Localisation.GetText(e_sLoc.Tous, "_#0115", "Erreur dans les paramètres"))
                         Environment.ExitCode = 1
 
                     End If
@@ -110,12 +110,12 @@ Module Main
             End If
 
         Catch ex As Exception
-            w_Bag.Journal.Ajoute_Evenement(1, w_Bag.Localisation.GetText(0,"_#0000", "Application general error -- %1", ex.Message), Application.ProductName, "9999", e_NiveauLog.Critique)
+            w_Bag.Journal.Ajoute_Evenement(e_SectionsLogs.Application, w_Bag.Localisation.GetText(e_sLoc.Tous, "_#0000", "Application general error -- %1", ex.Message), Application.ProductName, "9999", e_NiveauLog.Critique)
             Environment.ExitCode = 5
         End Try
 
         ' This is reached on every path, including after the Catch.
-        w_Bag.Journal.Ajoute_Evenement(1, w_Bag.Localisation.GetText(0,"_#0116", "Fin de l'application"))
+        w_Bag.Journal.Ajoute_Evenement(e_SectionsLogs.Application, w_Bag.Localisation.GetText(e_sLoc.Tous, "_#0116", "Fin de l'application"))
         w_Bag.Journal.Sauvegarde()
 
     End Sub
