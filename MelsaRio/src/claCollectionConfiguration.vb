@@ -97,7 +97,7 @@ Public Class claCollectionConfiguration
             objConfigurations = CType(value, claConfiguration)
             ' A second configuration with the same identifier makes SortedList.Add throw
             ' ArgumentException.
-            Me._oConfigs.Add(CInt(objConfigurations.Identifiant), objConfigurations)
+            Me._oConfigs.Add(objConfigurations.Identifiant, objConfigurations)
             If objConfigurations.Identifiant > 0 Then
                 ' Pads the gaps with placeholders so a name sits at the index of its identifier.
                 ' For example, with 2 names and identifier 5, this adds --02-- to --05--, then
@@ -105,7 +105,7 @@ Public Class claCollectionConfiguration
                 While Me._strTabNomConfiguration.Count <= objConfigurations.Identifiant
                     Me._strTabNomConfiguration.Add("--" & Format(Me._strTabNomConfiguration.Count, "00") & "-- : Deleted")
                 End While
-                Me._strTabNomConfiguration(CInt(objConfigurations.Identifiant)) = Format(objConfigurations.Identifiant, "00") & " : " & objConfigurations.Description
+                Me._strTabNomConfiguration(objConfigurations.Identifiant) = Format(objConfigurations.Identifiant, "00") & " : " & objConfigurations.Description
             End If
             ' Returns the new count, not the position of the item.
             Return Me._oConfigs.Count
@@ -134,7 +134,7 @@ Public Class claCollectionConfiguration
         If value.GetType Is GetType(claConfiguration) Then
             Dim oConfiguration As claConfiguration
             oConfiguration = CType(value, claConfiguration)
-            Me._oConfigs.Add(CInt(oConfiguration.Identifiant), oConfiguration)
+            Me._oConfigs.Add(oConfiguration.Identifiant, oConfiguration)
         End If
     End Sub
 
@@ -166,7 +166,7 @@ Public Class claCollectionConfiguration
             Dim oConfiguration As claConfiguration
             oConfiguration = CType(value, claConfiguration)
             ' Removes by identifier; the name stays in the name list.
-            Me._oConfigs.Remove(CInt(oConfiguration.Identifiant))
+            Me._oConfigs.Remove(oConfiguration.Identifiant)
         End If
     End Sub
 
@@ -217,7 +217,7 @@ Public Class claCollectionConfiguration
 
     Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
         ' Enumerates in ascending identifier order.
-        Return CType(Me._oConfigs.Values.GetEnumerator(), IEnumerator)
+        Return Me._oConfigs.Values.GetEnumerator()
     End Function
 #End Region
 End Class

@@ -69,7 +69,7 @@ Public Class claPlanificationTache
             blnSucces = True
 
             'si la planification n'existe pas, on la crée
-            Dim oTache = _oPlanification.Add(getNomTache(CInt(p_Configuration.Identifiant)))
+            Dim oTache = _oPlanification.Add(getNomTache(p_Configuration.Identifiant))
 
 
             'on controles si on a réussit à créer une planification
@@ -78,7 +78,7 @@ Public Class claPlanificationTache
                 oTache.Nom_Application = My.Application.Info.AssemblyName & ".EXE"
                 ' The scheduled run starts this same executable with the configuration Id, e.g.
                 ' "/config:5".
-                oTache.Ligne_Commande = "/config:" & CInt(p_Configuration.Identifiant)
+                oTache.Ligne_Commande = "/config:" & p_Configuration.Identifiant
                 oTache.Flags = 0
                 oTache.Interval_Reessaie_Erreur = 0
                 oTache.Nb_Reessaie_Erreur = 0
@@ -149,9 +149,9 @@ Public Class claPlanificationTache
         Try
 
             'On vérifie si la tache existe
-            If _oPlanification.Item(getNomTache(CInt(p_Configuration.Identifiant))) IsNot Nothing Then
+            If _oPlanification.Item(getNomTache(p_Configuration.Identifiant)) IsNot Nothing Then
                 'on supprime la planification
-                _oPlanification.Remove(getNomTache(CInt(p_Configuration.Identifiant)))
+                _oPlanification.Remove(getNomTache(p_Configuration.Identifiant))
             Else
                 blnSucces = False
             End If
@@ -169,7 +169,7 @@ Public Class claPlanificationTache
     'On fait une modification de la planification
     Public Function ModifierTache(p_configuration As claConfiguration, p_User As String, p_Pwd As String) As Boolean
         'si la tache existe, on doit l'effacer (la resauvegarder par la suite)
-        If getTache(CInt(p_configuration.Identifiant)) IsNot Nothing Then
+        If getTache(p_configuration.Identifiant) IsNot Nothing Then
             ' Replacement is remove then add; if the add fails, no task remains for this
             ' configuration.
             If SupprimerTache(p_configuration) Then

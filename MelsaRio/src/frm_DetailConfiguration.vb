@@ -58,7 +58,7 @@ Public Class frm_DetailConfiguration
                 cbo_ListeServeurs.Enabled = False
                 cbo_ListeBases.Enabled = False
             Case Enumerations.e_ModeSaisie.Duplication
-                _ConfigurationCourante = New claConfiguration(DirectCast(_oBag.Configurations(p_IdConfiguration), claConfiguration))
+                _ConfigurationCourante = New claConfiguration(_oBag.Configurations(p_IdConfiguration))
                 _ConfigurationCourante.Description =
                     _ConfigurationCourante.Description &
                     _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0156", " (Copie) ")
@@ -67,7 +67,7 @@ Public Class frm_DetailConfiguration
                 cbo_ListeServeurs.Enabled = True
                 cbo_ListeBases.Enabled = True
             Case Enumerations.e_ModeSaisie.Consultation
-                _ConfigurationCourante = DirectCast(_oBag.Configurations(p_IdConfiguration), claConfiguration)
+                _ConfigurationCourante = _oBag.Configurations(p_IdConfiguration)
                 ' The identifier is padded to two digits, for example 7 gives "Config #07 :
                 ' Consultation".
                 Me.Text = _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0033", "Config") & " #" & Format(_ConfigurationCourante.Identifiant, "00") & " : " & _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0034", "Consultation")
@@ -330,7 +330,7 @@ Public Class frm_DetailConfiguration
         Dim t As Calrevo.PlanificateurTache.Tache
 
         Try
-            t = _oBag.Planification.getTache(CInt(_ConfigurationCourante.Identifiant))
+            t = _oBag.Planification.getTache(_ConfigurationCourante.Identifiant)
             btn_Valider.Enabled = True
             btn_ExecutionTache.Enabled = False
             If t Is Nothing Then
@@ -510,10 +510,10 @@ Public Class frm_DetailConfiguration
 
         Dim tache As Calrevo.PlanificateurTache.Tache
 
-        tache = _oBag.Planification.getTache(CInt(_ConfigurationCourante.Identifiant))
+        tache = _oBag.Planification.getTache(_ConfigurationCourante.Identifiant)
         _oBag.Journal.Ajoute_Evenement(
             e_TypeJournal.Evolution,
-            CInt(_ConfigurationCourante.Identifiant),
+            _ConfigurationCourante.Identifiant,
             _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0097", "Lancement de la sauvegarde vers : %1", _ConfigurationCourante.Repertoire_Destination),
             _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0089", "Configuration : %1", Format(_ConfigurationCourante.Identifiant, "00")), "0000", e_NiveauLog.Evenement)
 
@@ -525,12 +525,12 @@ Public Class frm_DetailConfiguration
                 tache.Run()
                 Do While tache.Etat = 267008 Or tache.Etat = 267011 Or tache.Etat = 267012
                     System.Windows.Forms.Application.DoEvents()
-                    tache = _oBag.Planification.getTache(CInt(_ConfigurationCourante.Identifiant))
+                    tache = _oBag.Planification.getTache(_ConfigurationCourante.Identifiant)
                 Loop
 
                 Do While tache.Etat = 267009
                     System.Windows.Forms.Application.DoEvents()
-                    tache = _oBag.Planification.getTache(CInt(_ConfigurationCourante.Identifiant))
+                    tache = _oBag.Planification.getTache(_ConfigurationCourante.Identifiant)
                 Loop
             End If
             Me.Cursor = Cursors.Default
@@ -543,14 +543,14 @@ Public Class frm_DetailConfiguration
         If tache.Code_Sortie <> 0 Then
             _oBag.Journal.Ajoute_Evenement(
                 e_TypeJournal.Evolution,
-                CInt(_ConfigurationCourante.Identifiant),
+                _ConfigurationCourante.Identifiant,
                 _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0100", "Erreur lors de la sauvegarde : %1", Format(tache.Code_Sortie, "0x00")),
                 _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0089", "Configuration : %1", Format(_ConfigurationCourante.Identifiant, "00")), "0000", e_NiveauLog.Erreur)
             MsgBox(_oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0131", "Une erreur est survenue lors de l'exécution de la sauvegarde, Veuillez lire le journal de la configuration."), MsgBoxStyle.Critical, _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0137", "Exécution de sauvegarde"))
         Else
             _oBag.Journal.Ajoute_Evenement(
                             e_TypeJournal.Evolution,
-                            CInt(_ConfigurationCourante.Identifiant),
+                            _ConfigurationCourante.Identifiant,
                             _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0098", "Sauvegarde de la base terminée avec succès"),
                             _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0089", "Configuration : %1", Format(_ConfigurationCourante.Identifiant, "00")), "0000", e_NiveauLog.Succes)
             MsgBox(_oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0000", "Sauvegarde de la base terminée avec succès."), MsgBoxStyle.Information, _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0137", "Exécution de sauvegarde"))
@@ -595,13 +595,13 @@ Public Class frm_DetailConfiguration
                 If _ModeSaisie = Enumerations.e_ModeSaisie.Creation Or _ModeSaisie = Enumerations.e_ModeSaisie.Duplication Then
                     _oBag.Journal.Ajoute_Evenement(
                         e_TypeJournal.Evolution,
-                        CInt(_ConfigurationCourante.Identifiant),
+                        _ConfigurationCourante.Identifiant,
                         _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0121", "Création de la configuration"),
                         _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0089", "Configuration : %1", Format(_ConfigurationCourante.Identifiant, "00")), "0000", e_NiveauLog.Evenement)
                 Else
                     _oBag.Journal.Ajoute_Evenement(
                         e_TypeJournal.Evolution,
-                        CInt(_ConfigurationCourante.Identifiant),
+                        _ConfigurationCourante.Identifiant,
                         _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0122", "Modification de la configuration"),
                         _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0089", "Configuration : %1", Format(_ConfigurationCourante.Identifiant, "00")), "0000", e_NiveauLog.Evenement)
                 End If
@@ -636,7 +636,7 @@ Public Class frm_DetailConfiguration
                 If _ConfigurationCourante.Suppression Then
                     _oBag.Journal.Ajoute_Evenement(
                         e_TypeJournal.Application,
-                        CInt(_ConfigurationCourante.Identifiant),
+                        _ConfigurationCourante.Identifiant,
                         _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0086", "Une erreur est survenue lors de la suppression de la configuration, Veuillez contacter le support technique"),
                         _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0089", "Configuration : %1", Format(_ConfigurationCourante.Identifiant, "00")), "1001", e_NiveauLog.Erreur)
                 Else
@@ -648,7 +648,7 @@ Public Class frm_DetailConfiguration
             Else
                 _oBag.Journal.Ajoute_Evenement(
                     e_TypeJournal.Application,
-                    CInt(_ConfigurationCourante.Identifiant),
+                    _ConfigurationCourante.Identifiant,
                     _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0086", "Une erreur est survenue lors de la suppression de la configuration, Veuillez contacter le support technique"),
                     _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0089", "Configuration : %1", Format(_ConfigurationCourante.Identifiant, "00")), "1002", e_NiveauLog.Erreur)
             End If
