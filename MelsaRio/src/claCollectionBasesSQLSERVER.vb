@@ -47,7 +47,6 @@ Public Class claCollectionBasesSQLSERVER
             _ListeBases.Clear()
             f_GetListeBaseLogiciel(_myTable)
         Catch _ex As SqlClient.SqlException
-            Dim _ErrorCode As Integer = _ex.ErrorCode
         Catch _exe As Exception
 
         Finally

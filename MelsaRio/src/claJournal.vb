@@ -216,7 +216,6 @@ Public MustInherit Class claJournal
         ' Purge des evenements de plus de 12 mois
         Dim dtePurge As Date
 
-        dtePurge = Date.Today
         ' The cutoff is the first day of the current month, a year back: on any day in May, events
         ' dated on or before the first of May of the previous year are deleted.
         dtePurge = New Date(Date.Today.Year, Date.Today.Month, 1)

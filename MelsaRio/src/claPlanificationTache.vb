@@ -17,7 +17,6 @@ Public Class claPlanificationTache
 
     'Retoune le nom de la tache à partir du Id de la configuration
     Private Function getNomTache(ByVal p_IdConfiguration As Integer) As String
-        Dim strNom As String = String.Empty
         ' Id 5 gives "MelsaRio_Config_005"; Ids above 999 keep all digits, e.g. 1234 gives
         ' "MelsaRio_Config_1234".
         Return cst_BaseNom & cst_Complement & Format(p_IdConfiguration, cst_FormatNumerotation)
@@ -25,7 +24,6 @@ Public Class claPlanificationTache
 
     'Retoune le nom de la tache à partir d'un nom donné
     Private Function getNomTache(ByVal p_NomTache As String) As String
-        Dim strNom As String = String.Empty
         ' Only the base prefix is added, so p_NomTache must hold the rest of the name, such as
         ' "Config_005".
         Return cst_BaseNom & p_NomTache

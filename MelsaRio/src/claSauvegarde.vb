@@ -75,8 +75,6 @@ Public Class claSauvegarde
 
     Public Function Sauvegarde(Optional ByVal p_blnImmediate As Boolean = False) As Boolean
 
-        Const c_NomFonction As String = "Sauvegarde"
-
         Dim strCommande As String = String.Empty
 
         Dim dteDebut As DateTime = DateTime.Now
@@ -116,7 +114,7 @@ Public Class claSauvegarde
                             ' Database names cannot be passed as parameters in ALTER or BACKUP, so
                             ' the name is spliced in brackets. @Base is only compared as a value
                             ' against sysdatabases.
-                            strCommande += "ALTER DATABASE  [doc_" & f_EchappeNom(_oConfiguration.Base) & "]" & " " & " SET RECOVERY FULL;" & ""
+                            strCommande += "ALTER DATABASE  [doc_" & f_EchappeNom(_oConfiguration.Base) & "]  SET RECOVERY FULL;"
 
                             Using oCommand As SqlCommand = _oConnection.CreateCommand
                                 ' Zero means no time limit, since backups of large databases can
@@ -131,7 +129,7 @@ Public Class claSauvegarde
                             ' NOINIT appends, so the full backup and the log backup below land as
                             ' two backup sets in the same file. NOFORMAT keeps the existing media
                             ' header.
-                            strCommande += "BACKUP DATABASE [doc_" & f_EchappeNom(_oConfiguration.Base) & "]" & "  " & " TO  DISK = @Disk  WITH NOFORMAT, " & " NOINIT,   " & " NAME = @Name   " & "" & "" & ""
+                            strCommande += "BACKUP DATABASE [doc_" & f_EchappeNom(_oConfiguration.Base) & "]   TO  DISK = @Disk  WITH NOFORMAT,  NOINIT,    NAME = @Name   "
                             Using oCommand As SqlCommand = _oConnection.CreateCommand
                                 oCommand.CommandTimeout = 0
                                 oCommand.CommandText = strCommande
@@ -142,7 +140,7 @@ Public Class claSauvegarde
                             End Using
 
                             strCommande = "if exists(select * from sysdatabases where name = @Base)"
-                            strCommande += "BACKUP LOG [doc_" & f_EchappeNom(_oConfiguration.Base) & "]  " & " TO  DISK = @Disk WITH NOINIT   " & "" & "" & ""
+                            strCommande += "BACKUP LOG [doc_" & f_EchappeNom(_oConfiguration.Base) & "]   TO  DISK = @Disk WITH NOINIT   "
                             Using oCommand As SqlCommand = _oConnection.CreateCommand
                                 oCommand.CommandTimeout = 0
                                 oCommand.CommandText = strCommande
@@ -165,7 +163,7 @@ Public Class claSauvegarde
                     _strFichierDestination = strNomFichier
 
                     strCommande = "if exists(select * from sysdatabases where name = @Base)"
-                    strCommande += "ALTER DATABASE  [" & f_EchappeNom(_oConfiguration.Base) & "]" & " " & " SET RECOVERY FULL;" & ""
+                    strCommande += "ALTER DATABASE  [" & f_EchappeNom(_oConfiguration.Base) & "]  SET RECOVERY FULL;"
                     Using oCommand As SqlCommand = _oConnection.CreateCommand
                         oCommand.CommandTimeout = 0
                         oCommand.CommandText = strCommande
@@ -175,7 +173,7 @@ Public Class claSauvegarde
 
                     ' Unlike the other steps, this one has no existence test, so a missing
                     ' database throws and is logged as an error by the Catch below.
-                    strCommande = "BACKUP DATABASE [" & f_EchappeNom(_oConfiguration.Base) & "]" & "  " & " TO  DISK = @Disk  WITH NOFORMAT, " & " NOINIT,   " & " NAME = @Name   " & "" & "" & ""
+                    strCommande = "BACKUP DATABASE [" & f_EchappeNom(_oConfiguration.Base) & "]   TO  DISK = @Disk  WITH NOFORMAT,  NOINIT,    NAME = @Name   "
                     Using oCommand As SqlCommand = _oConnection.CreateCommand
                         oCommand.CommandTimeout = 0
                         oCommand.CommandText = strCommande
@@ -185,7 +183,7 @@ Public Class claSauvegarde
                     End Using
 
                     strCommande = "if exists(select * from sysdatabases where name = @Base)"
-                    strCommande += "BACKUP LOG [" & f_EchappeNom(_oConfiguration.Base) & "]  " & " TO  DISK = @Disk WITH NOINIT   " & "" & "" & ""
+                    strCommande += "BACKUP LOG [" & f_EchappeNom(_oConfiguration.Base) & "]   TO  DISK = @Disk WITH NOINIT   "
                     Using oCommand As SqlCommand = _oConnection.CreateCommand
                         oCommand.CommandTimeout = 0
                         oCommand.CommandText = strCommande
@@ -231,19 +229,6 @@ Public Class claSauvegarde
     ''' Configuration setter throw when the server is unreachable.
     ''' </summary>
     Private Sub f_Initialise()
-
-        Dim lstServeurParts() As String = _oConfiguration.Serveur.Split(New Char() {"\"})
-
-        Dim strServeur As String = String.Empty
-        Dim strServeurNom As String = String.Empty
-
-        If lstServeurParts.Length = 2 Then
-            strServeur = lstServeurParts(0)
-            strServeurNom = lstServeurParts(1)
-        Else
-            strServeur = _oConfiguration.Serveur
-        End If
-
 
         ' A connection opened for a previous configuration is closed before it takes the new one.
         _oConnection.Close()
@@ -291,19 +276,13 @@ Public Class claSauvegarde
         Dim strNom As String = String.Empty
 
         Dim lstFichier As New List(Of DateTime)
-        Dim lngTailleCollection As Integer = 0
 
         Dim lngNombre As Int32
-        Dim blnDeplacementEffectue As Boolean
-        Dim dteAncienne As DateTime
         Dim lstMatch As Text.RegularExpressions.Match
         Dim dteFichier As DateTime
-        Dim dteNouvelle As DateTime
 
         lngNombre = 0
         strNom = String.Empty
-        blnDeplacementEffectue = False
-        dteNouvelle = DateTime.MaxValue
 
         'on select que les fichier .bak et on verifie si il font partie des fichier de sauvegarde generer par le backup.dbcc. Si c'est le cas on verifie leur qte afin de savoir sr  des fichier deviennet caduc et doivent donc etres supprimé.
         For Each strFichier As String In FileIO.FileSystem.GetFiles(_oConfiguration.Repertoire_Destination, FileIO.SearchOption.SearchTopLevelOnly, "Config." & Format(_oConfiguration.Identifiant, "00") & "." & _oConfiguration.Base & ".job.*.bak")
@@ -322,10 +301,6 @@ Public Class claSauvegarde
                 DateTime.TryParse(lstMatch.Groups(1).Value & " " & lstMatch.Groups(2).Value & ":" & lstMatch.Groups(3).Value & ":" & lstMatch.Groups(4).Value, dteFichier)
 
                 If DateTime.Compare(dteFichier, DateTime.MinValue) <> 0 Then
-
-                    If DateTime.Compare(dteFichier, dteNouvelle) < 0 Then
-                        dteNouvelle = dteFichier
-                    End If
 
                     ' Insertion sort that keeps lstFichier ascending; an equal date goes before
                     ' the existing one.
@@ -353,7 +328,6 @@ Public Class claSauvegarde
         ' call made for the same run (doc, then main) therefore only builds a name.
         If _oConfiguration.Nombre_Sauvegarde_Concervee <= lngNombre And _blnDeplacementEffectuer = False Then
             _blnDeplacementEffectuer = True
-            blnDeplacementEffectue = True
 
             ' The list is sorted oldest first, so index 0 is always the oldest. Removal stops at
             ' N-1 files so the backup about to be written brings the total back to N. With N = 5
@@ -374,12 +348,6 @@ Public Class claSauvegarde
                 lstFichier.RemoveAt(0)
 
             End While
-        End If
-
-        If _blnDeplacementEffectuer = True And blnDeplacementEffectue = False Then
-            If _oConfiguration.Nombre_Sauvegarde_Concervee <= lngTailleCollection Then
-                lngTailleCollection = _oConfiguration.Nombre_Sauvegarde_Concervee
-            End If
         End If
 
         ' Returns the bare file name, e.g. identifiant 7 gives

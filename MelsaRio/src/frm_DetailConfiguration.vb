@@ -375,8 +375,6 @@ Public Class frm_DetailConfiguration
         Dim StrTmp() As String
 
         Try
-            Dim phTokenHandle As IntPtr = IntPtr.Zero
-            Dim dwFlags As IntPtr = IntPtr.Zero
             StrTmp = Split(txt_Compte.Text, "\")
             If StrTmp.Length > 1 Then
                 strDomaine = StrTmp(0)
