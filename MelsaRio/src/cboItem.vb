@@ -9,7 +9,7 @@ Public Class cboItem
     Private _strAffichage As String
 
     'On défini le membre privé qui recevra la valeur associée à l'élément affichage
-    Private _strValeur As Object
+    Private _oValeur As Object
 
     'On déclare les propriétés
     <Bindable(True, BindingDirection.TwoWay)>
@@ -25,10 +25,10 @@ Public Class cboItem
     <Bindable(True, BindingDirection.TwoWay)>
     Public Property Valeur() As Object
         Get
-            Return _strValeur
+            Return _oValeur
         End Get
         Set(ByVal PropriéteValeur As Object)
-            _strValeur = PropriéteValeur
+            _oValeur = PropriéteValeur
         End Set
     End Property
 

@@ -108,20 +108,20 @@ Public Class claCollectionBasesSQLSERVER
                 _strPattern = "^Tfs_.*$"
         End Select
         Dim _Regex As New System.Text.RegularExpressions.Regex(_strPattern)
-        Dim _baseSQl As claBaseSQLSERVER
+        Dim _baseSQL As claBaseSQLSERVER
         Dim _key As claKeyBaseSQLSERVER
         For Each _laDatabase As DataRow In p_dtBase.Rows
             If _Regex.IsMatch(_laDatabase("database_name")) Then
-                _baseSQl = New claBaseSQLSERVER(_laDatabase("database_name"))
+                _baseSQL = New claBaseSQLSERVER(_laDatabase("database_name"))
                 _key = New claKeyBaseSQLSERVER(_laDatabase("database_name"))
                 ' Id is the order of discovery, not the sorted position. If the rows come as
                 ' reflexclient12 and then reflexclient3, they get Ids 0 and 1, while reflexclient3
                 ' sorts first.
-                _baseSQl.Id = _ListeBases.Count
+                _baseSQL.Id = _ListeBases.Count
                 ' Add throws when a key compares equal to one already present, for example
                 ' reflexclient5 and reflexclient05. The catch in f_GetListeBases then ends the
                 ' scan with the entries added so far.
-                _ListeBases.Add(_key, _baseSQl)
+                _ListeBases.Add(_key, _baseSQL)
             End If
         Next
     End Sub
@@ -194,15 +194,15 @@ Public Class claKeyBaseSQLSERVER
             Dim _match2 As System.Text.RegularExpressions.Match = _RegPattern.Match(_uneKeyBase._strNomBase)
 
             If _match1.Captures.Count > 0 And _match2.Captures.Count > 0 Then
-                Dim _Result1 As Integer = CInt(_match1.Captures(0).ToString).CompareTo(CInt(_match2.Captures(0).ToString))
+                Dim _ResultNumero As Integer = CInt(_match1.Captures(0).ToString).CompareTo(CInt(_match2.Captures(0).ToString))
                 ' Left with the match index keeps the characters before the digits, so FICH05
                 ' gives FICH. String.CompareTo follows the current culture.
-                Dim _Result2 As Integer = Left(_strNomBase, _match1.Captures(0).Index).CompareTo(Left(_uneKeyBase._strNomBase, _match2.Captures(0).Index))
-                If _Result2 <> 0 Then
-                    Return _Result2
+                Dim _ResultPrefixe As Integer = Left(_strNomBase, _match1.Captures(0).Index).CompareTo(Left(_uneKeyBase._strNomBase, _match2.Captures(0).Index))
+                If _ResultPrefixe <> 0 Then
+                    Return _ResultPrefixe
                 Else
                     ' The number only decides between equal prefixes.
-                    Return _Result1
+                    Return _ResultNumero
                 End If
             End If
             ' Without a number on both sides, the names are compared as plain strings.

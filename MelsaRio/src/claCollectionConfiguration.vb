@@ -93,19 +93,19 @@ Public Class claCollectionConfiguration
     Public Function Add(ByVal value As Object) As Integer Implements IList.Add
         ' The exact type is required, so other types add nothing and return -1.
         If value.GetType Is GetType(claConfiguration) Then
-            Dim objConfigurations As claConfiguration
-            objConfigurations = CType(value, claConfiguration)
+            Dim oConfiguration As claConfiguration
+            oConfiguration = CType(value, claConfiguration)
             ' A second configuration with the same identifier makes SortedList.Add throw
             ' ArgumentException.
-            Me._oConfigs.Add(objConfigurations.Identifiant, objConfigurations)
-            If objConfigurations.Identifiant > 0 Then
+            Me._oConfigs.Add(oConfiguration.Identifiant, oConfiguration)
+            If oConfiguration.Identifiant > 0 Then
                 ' Pads the gaps with placeholders so a name sits at the index of its identifier.
                 ' For example, with 2 names and identifier 5, this adds --02-- to --05--, then
                 ' 05 takes the place of --05--, as it does when loaded after a higher identifier.
-                While Me._strTabNomConfiguration.Count <= objConfigurations.Identifiant
+                While Me._strTabNomConfiguration.Count <= oConfiguration.Identifiant
                     Me._strTabNomConfiguration.Add("--" & Format(Me._strTabNomConfiguration.Count, "00") & "-- : Deleted")
                 End While
-                Me._strTabNomConfiguration(objConfigurations.Identifiant) = Format(objConfigurations.Identifiant, "00") & " : " & objConfigurations.Description
+                Me._strTabNomConfiguration(oConfiguration.Identifiant) = Format(oConfiguration.Identifiant, "00") & " : " & oConfiguration.Description
             End If
             ' Returns the new count, not the position of the item.
             Return Me._oConfigs.Count

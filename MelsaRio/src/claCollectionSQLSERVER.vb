@@ -66,7 +66,7 @@ Public Class claCollectionSQLSERVER
     'Peuple la liste des instances disponibles
     Private Sub f_GetListeInstances()
         'get the sql server enumerator instance
-        Dim instance As SqlDataSourceEnumerator = SqlDataSourceEnumerator.Instance
+        Dim oEnumerateur As SqlDataSourceEnumerator = SqlDataSourceEnumerator.Instance
 
         ' An entry with Id 0 and empty names is added first, so discovered instances are numbered
         ' from 1.
@@ -75,20 +75,20 @@ Public Class claCollectionSQLSERVER
         oInst.Id = 0
         _ListInstances.Add(oInst.Serveur_Instance, oInst)
 
-        For Each table As DataRow In instance.GetDataSources.Rows
+        For Each oLigne As DataRow In oEnumerateur.GetDataSources.Rows
             oInst = New claInstanceSQLSERVER
-            oInst.NomServeur = CType(table.Item("ServerName"), String) 'Ajout du nom du serveur
+            oInst.NomServeur = CType(oLigne.Item("ServerName"), String) 'Ajout du nom du serveur
 
             'si le nom de l'instance est nulle
-            oInst.NomInstance = IIf(IsDBNull(table.Item("InstanceName")), String.Empty, table.Item("InstanceName"))
+            oInst.NomInstance = IIf(IsDBNull(oLigne.Item("InstanceName")), String.Empty, oLigne.Item("InstanceName"))
 
             'si l'instance est un cluster
-            If Not IsDBNull(table.Item("IsClustered")) Then
+            If Not IsDBNull(oLigne.Item("IsClustered")) Then
                 ' Any value other than "No" counts as a cluster; a null leaves the default False.
-                oInst.EstCluster = IIf(table.Item("IsClustered") = "No", False, True)
+                oInst.EstCluster = IIf(oLigne.Item("IsClustered") = "No", False, True)
             End If
 
-            oInst.NumeroVersion = IIf(IsDBNull(table.Item("Version")), String.Empty, table.Item("Version"))
+            oInst.NumeroVersion = IIf(IsDBNull(oLigne.Item("Version")), String.Empty, oLigne.Item("Version"))
             ' Count is read before the add: the first row gets 1, the second 2, and so on.
             oInst.Id = _ListInstances.Count
             ' Two rows with the same server\instance make Add throw, which aborts the constructor.

@@ -30,7 +30,7 @@ Public MustInherit Class claJournal
     Private _strRepertoire As String
     Private _strNomFichier As String
     Private _strNomFichierDiff As String
-    Private _strStream As System.IO.FileStream
+    Private _fstreamFichierDiff As System.IO.FileStream
 
     Private _blnSauvegarder As Boolean
 
@@ -158,7 +158,7 @@ Public MustInherit Class claJournal
         Do
             _strNomFichierDiff = My.Application.Info.ProductName & ".Diff." & Format(iCount, "00") & ".log"
             Try
-                _strStream = System.IO.File.OpenWrite(_strRepertoire & "\" & _strNomFichierDiff)
+                _fstreamFichierDiff = System.IO.File.OpenWrite(_strRepertoire & "\" & _strNomFichierDiff)
                 iCount = -1
             Catch ex As Exception
                 iCount = If(IO.File.Exists(_strRepertoire & "\" & _strNomFichierDiff), iCount + 1, -1)
@@ -166,11 +166,11 @@ Public MustInherit Class claJournal
         Loop While iCount <> -1
 
         If _strRepertoire.Trim.Length > 0 And _strNomFichier.Trim.Length > 0 Then
-            If Not (_strStream Is Nothing) Then
+            If Not (_fstreamFichierDiff Is Nothing) Then
                 ' GetChanges keeps only rows changed since the last AcceptChanges, so the change
                 ' file holds just the events added or deleted in this session; with none, it stays empty.
-                If _dsJournal.HasChanges Then _dsJournal.GetChanges.WriteXml(_strStream)
-                _strStream.Close()
+                If _dsJournal.HasChanges Then _dsJournal.GetChanges.WriteXml(_fstreamFichierDiff)
+                _fstreamFichierDiff.Close()
                 _blnSauvegarder = True
             End If
         End If
@@ -278,13 +278,13 @@ Public MustInherit Class claJournal
 
         For Each strFichier As String In IO.Directory.GetFiles(p_strRepertoire, My.Application.Info.ProductName & ".Diff.??.log")
             Try
-                Dim fifoInfoFichier As IO.FileInfo
-                fifoInfoFichier = New IO.FileInfo(strFichier)
+                Dim oInfoFichier As IO.FileInfo
+                oInfoFichier = New IO.FileInfo(strFichier)
 
                 dsTemp.Clear()
 
                 blnChargé = False
-                If fifoInfoFichier.Length > 0 Then
+                If oInfoFichier.Length > 0 Then
                     dsTemp.ReadXml(strFichier)
                     blnChargé = True
                 End If

@@ -16,19 +16,19 @@ Public Class claJournalVsDataBackup
     End Sub
 
     Public Overrides Function getNomSection(p_ValEnum As Integer) As String
-        Dim eTempsem As Enumerations.e_SectionsLogs
+        Dim eSection As Enumerations.e_SectionsLogs
 
-        eTempsem = CType(p_ValEnum, Enumerations.e_SectionsLogs)
-        Return _oBag.getTextEnumeration(eTempsem)
+        eSection = CType(p_ValEnum, Enumerations.e_SectionsLogs)
+        Return _oBag.getTextEnumeration(eSection)
     End Function
 
     ''' <summary>
     ''' Same as getNomSection but asks the bag for the short text.
     ''' </summary>
     Public Overrides Function getNomSectionCourt(p_ValEnum As Integer) As String
-        Dim eTempsem As Enumerations.e_SectionsLogs
-        eTempsem = CType(p_ValEnum, Enumerations.e_SectionsLogs)
-        Return _oBag.getTextEnumeration(eTempsem, True)
+        Dim eSection As Enumerations.e_SectionsLogs
+        eSection = CType(p_ValEnum, Enumerations.e_SectionsLogs)
+        Return _oBag.getTextEnumeration(eSection, True)
     End Function
 
 End Class

@@ -182,14 +182,14 @@ Public Class frm_DetailConfiguration
     ''' An Id of 0 clears the database list. Any other Id needs a software selected, because its
     ''' value is passed to the collection.
     ''' </summary>
-    Private Sub f_GetListeTables(ByVal p_Identifiant As Integer)
-        Dim _ListeTables As claCollectionBasesSQLSERVER
+    Private Sub f_GetListeBases(ByVal p_Identifiant As Integer)
+        Dim _ListeBases As claCollectionBasesSQLSERVER
         Me.Cursor = Cursors.WaitCursor
         If p_Identifiant <> 0 Then
-            _ListeTables = New claCollectionBasesSQLSERVER(
+            _ListeBases = New claCollectionBasesSQLSERVER(
                 _oBag.InstancesSQL.getInstance(p_Identifiant),
                 CType(DirectCast(cbo_ListeLogiciel.SelectedItem, cboItem).Valeur, Enumerations.e_Logiciels))
-            cbo_ListeBases.DataSource = _ListeTables.ListeBases
+            cbo_ListeBases.DataSource = _ListeBases.ListeBases
             cbo_ListeBases.DisplayMember = "Nom_Base"
             cbo_ListeBases.ValueMember = "Id"
         Else
@@ -684,7 +684,7 @@ Public Class frm_DetailConfiguration
 
     Private Sub cbo_ListeServeurs_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbo_ListeServeurs.SelectedIndexChanged
         If Not cbo_ListeServeurs.SelectedItem Is Nothing Then
-            f_GetListeTables(DirectCast(cbo_ListeServeurs.SelectedItem, claInstanceSQLSERVER).Id)
+            f_GetListeBases(DirectCast(cbo_ListeServeurs.SelectedItem, claInstanceSQLSERVER).Id)
         End If
     End Sub
 
@@ -699,7 +699,7 @@ Public Class frm_DetailConfiguration
     ''' shown again. This path skips the save prompt of Formulaire_Annuler_Saisie. An application
     ''' exit or a Windows shutdown closes it.
     ''' </summary>
-    Private Sub frm_DetailPlanification_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frm_DetailConfiguration_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If e.CloseReason <> CloseReason.UserClosing And e.CloseReason <> CloseReason.None Then Exit Sub
         e.Cancel = True
         Me.Hide()
@@ -805,7 +805,7 @@ Public Class frm_DetailConfiguration
                 cbo_ListeServeurs.Enabled = True
                 cbo_ListeBases.Enabled = True
                 If Not cbo_ListeServeurs.SelectedItem Is Nothing Then
-                    f_GetListeTables(DirectCast(cbo_ListeServeurs.SelectedItem, claInstanceSQLSERVER).Id)
+                    f_GetListeBases(DirectCast(cbo_ListeServeurs.SelectedItem, claInstanceSQLSERVER).Id)
                     ' The base chosen before the software changed is not kept.
                     cbo_ListeBases.SelectedIndex = -1
                 End If
