@@ -226,12 +226,10 @@ Public Class VSColorPad
     End Sub
 
     Private Function f_Creer_Bitmap_Couleur(ByVal p_Color As Color) As Image
-        Dim oInterne As Color
         Dim oImage As Image
         Dim taille As Integer = _BoxSize
 
         oImage = New Bitmap(taille, taille)
-        oInterne = System.Drawing.Color.FromArgb(255, p_Color.R, p_Color.G, p_Color.B)
         Using objBrush As New System.Drawing.SolidBrush(p_Color)
             With Graphics.FromImage(oImage)
                 ' The fill and the border both use taille - 1 so the one-pixel black outline stays

@@ -458,9 +458,9 @@ Public Class VSDataGridTextBoxColumn
                 Case eTextBoxColumnType.Integer
 
                     If Me._ThousandsVisible Then
-                        Me._BoxFormat = New String("#,0")
+                        Me._BoxFormat = "#,0"
                     Else
-                        Me._BoxFormat = New String("0")
+                        Me._BoxFormat = "0"
                     End If
                     ' Units are wrapped in double quotes so the format treats them as literal
                     ' text. For example, left unit EUR and right unit kg with thousands on
@@ -474,9 +474,9 @@ Public Class VSDataGridTextBoxColumn
                     If Me._ThousandsVisible Then
                         ' The pad length is the prefix length plus the digit count. For
                         ' example, 2 digits give "#,0.00" here and "0.00" in the branch below.
-                        Me._BoxFormat = New String("#,0.").PadRight(Me._DecimalDigits + 4, "0"c)
+                        Me._BoxFormat = "#,0.".PadRight(Me._DecimalDigits + 4, "0"c)
                     Else
-                        Me._BoxFormat = New String("0.").PadRight(Me._DecimalDigits + 2, "0"c)
+                        Me._BoxFormat = "0.".PadRight(Me._DecimalDigits + 2, "0"c)
                     End If
                     If Me._LeftUnit.Length > 0 Then Me._BoxFormat = """" + Me._LeftUnit + """ " + Me._BoxFormat
                     If Me._RightUnit.Length > 0 Then Me._BoxFormat = Me._BoxFormat + " """ + Me._RightUnit + """"
