@@ -920,26 +920,26 @@ Public Class VSComboBox
             ' Récupération d'un objet Graphics
             Dim g As Graphics = ComboBox1.CreateGraphics()
 
-            Dim enum1 As IEnumerator = ComboBox1.Items.GetEnumerator()
-            Dim tam As Single = 0.0F
-            Dim vartam As Single = 0.0F
+            Dim l_Items As IEnumerator = ComboBox1.Items.GetEnumerator()
+            Dim l_MaxWidth As Single = 0.0F
+            Dim l_ItemWidth As Single = 0.0F
             Try
                 ' With autosize, the list takes the widest item's text plus 5 pixels, and the box
                 ' width is not used as a minimum. For example, a widest item of 180.4 gives 185,
                 ' and 207 when more items than MaxDropDownItems add a scroll bar (+22). An empty
                 ' list gives 5. If measuring throws, the previous width is kept, and the Graphics
                 ' is always disposed.
-                While enum1.MoveNext
+                While l_Items.MoveNext
                     ' Récupérer le width courant
-                    vartam = g.MeasureString(enum1.Current.ToString(), ComboBox1.Font).Width
+                    l_ItemWidth = g.MeasureString(l_Items.Current.ToString(), ComboBox1.Font).Width
                     ' Si c'est le plus grand width
-                    If tam < vartam Then
+                    If l_MaxWidth < l_ItemWidth Then
                         ' Enregistrer la dernière valeur
-                        tam = vartam
+                        l_MaxWidth = l_ItemWidth
                     End If
                 End While
                 ' Ajuster la zone de dessin
-                ComboBox1.DropDownWidth = CInt(tam) + 5
+                ComboBox1.DropDownWidth = CInt(l_MaxWidth) + 5
                 If Me.ComboBox1.Items.Count > Me.ComboBox1.MaxDropDownItems Then
                     ComboBox1.DropDownWidth += 22
                 End If

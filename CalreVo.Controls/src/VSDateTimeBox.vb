@@ -725,9 +725,9 @@ Public Class VSDateTimeBox
 
     Private Sub f_DrawTextBox()
         ' BoxLeft is scaled here, but its -1 test below uses the unscaled value.
-        Dim lef As Integer = CInt(_BoxLeft * _XScaleFactor)
-        Dim DTW As Integer = CInt(_DateBoxWidth * _XScaleFactor)
-        Dim TW As Integer = CInt(_TimeBoxWidth * _XScaleFactor)
+        Dim l_BoxLeft As Integer = CInt(_BoxLeft * _XScaleFactor)
+        Dim l_DateBoxWidth As Integer = CInt(_DateBoxWidth * _XScaleFactor)
+        Dim l_TimeBoxWidth As Integer = CInt(_TimeBoxWidth * _XScaleFactor)
 
         With Me
             Select Case _BoxDataType
@@ -735,14 +735,14 @@ Public Class VSDateTimeBox
                     With TextBox1
                         .Visible = True
                         .Top = 0
-                        .Width = DTW
+                        .Width = l_DateBoxWidth
                         If _BoxLeft > -1 Then
-                            .Left = lef
+                            .Left = l_BoxLeft
                         Else
                             ' Right-aligned layout: the width of the box and its button, plus
                             ' a 3-pixel gap, is taken from the control width. For example,
                             ' width 300, box 80 and button 16 give Left 201.
-                            .Left = Me.Width - DTW - _DateBtnBounds.Width - 3
+                            .Left = Me.Width - l_DateBoxWidth - _DateBtnBounds.Width - 3
                         End If
                         .Font = Me.Font
                     End With
@@ -751,17 +751,17 @@ Public Class VSDateTimeBox
                     With TextBox1
                         .Visible = True
                         .Top = 0
-                        .Width = DTW
+                        .Width = l_DateBoxWidth
                         If _BoxLeft > -1 Then
-                            .Left = lef
+                            .Left = l_BoxLeft
                         Else
                             If _TimeBtnVisible Then
                                 ' In DateTime mode both boxes and both buttons are packed to
                                 ' the right, with three 3-pixel gaps when the time button is
                                 ' shown.
-                                .Left = Me.Width - DTW - _DateBtnBounds.Width - TW - _TimeBtnBounds.Width - 9
+                                .Left = Me.Width - l_DateBoxWidth - _DateBtnBounds.Width - l_TimeBoxWidth - _TimeBtnBounds.Width - 9
                             Else
-                                .Left = Me.Width - DTW - _DateBtnBounds.Width - TW - 6
+                                .Left = Me.Width - l_DateBoxWidth - _DateBtnBounds.Width - l_TimeBoxWidth - 6
                             End If
                         End If
                         .Font = Me.Font
@@ -770,11 +770,11 @@ Public Class VSDateTimeBox
                     With TextBox2
                         .Visible = True
                         .Top = 0
-                        .Width = TW
+                        .Width = l_TimeBoxWidth
                         If _BoxLeft > -1 Then
                             ' With a fixed BoxLeft, the time box follows the date box, its
                             ' button and a 6-pixel gap.
-                            .Left = lef + DTW + _DateBtnBounds.Width + 6
+                            .Left = l_BoxLeft + l_DateBoxWidth + _DateBtnBounds.Width + 6
                         Else
                             If _TimeBtnVisible Then
                                 .Left = Me.Width - .Width - _TimeBtnBounds.Width - 3
@@ -789,9 +789,9 @@ Public Class VSDateTimeBox
                     With TextBox2
                         .Visible = True
                         .Top = 0
-                        .Width = TW
+                        .Width = l_TimeBoxWidth
                         If _BoxLeft > -1 Then
-                            .Left = lef
+                            .Left = l_BoxLeft
                         Else
                             If _TimeBtnVisible Then
                                 .Left = Me.Width - .Width - _TimeBtnBounds.Width - 3
@@ -898,13 +898,13 @@ Public Class VSDateTimeBox
 
     Private Sub f_DrawButtons(ByVal g As Graphics)
         Dim myPen As Pen
-        Dim DTW As Integer = CInt(_DateBoxWidth * _XScaleFactor)
-        Dim TW As Integer = CInt(_TimeBoxWidth * _XScaleFactor)
+        Dim l_DateBoxWidth As Integer = CInt(_DateBoxWidth * _XScaleFactor)
+        Dim l_TimeBoxWidth As Integer = CInt(_TimeBoxWidth * _XScaleFactor)
 
         If _BoxDataType <> eDateTimeBoxDataType.Time Then
             ' The date button sits 3 pixels right of the date box, so the boxes must already
             ' be placed.
-            _DateBtnBounds.X = TextBox1.Left + DTW + 3
+            _DateBtnBounds.X = TextBox1.Left + l_DateBoxWidth + 3
             If _DateBtnImage Is Nothing Then
                 myPen = New Pen(Color.Black, 1)
                 g.DrawRectangle(myPen, _DateBtnBounds)
@@ -922,7 +922,7 @@ Public Class VSDateTimeBox
         End If
 
         If _BoxDataType <> eDateTimeBoxDataType.Date AndAlso _TimeBtnVisible Then
-            _TimeBtnBounds.X = TextBox2.Left + TW + 3
+            _TimeBtnBounds.X = TextBox2.Left + l_TimeBoxWidth + 3
             If _TimeBtnImage Is Nothing Then
                 myPen = New Pen(Color.Black, 1)
                 g.DrawRectangle(myPen, _TimeBtnBounds)

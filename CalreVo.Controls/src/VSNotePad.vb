@@ -446,9 +446,9 @@ Public Class VSNotePad
     Public Sub SetToolTip(ByVal p_Control As eVSNotePadControl, ByVal p_tooltiptext As String)
         ' Each enum member name must equal the Name of a toolbar item. Renaming either side makes
         ' ContainsKey fail, and the tooltip is then dropped without an error.
-        Dim p_strControl = System.Enum.GetName(GetType(eVSNotePadControl), p_Control)
-        If ts_NotePad.Items.ContainsKey(p_strControl) Then
-            Dim oItemControl As ToolStripItem = ts_NotePad.Items.Item(p_strControl)
+        Dim l_ControlName = System.Enum.GetName(GetType(eVSNotePadControl), p_Control)
+        If ts_NotePad.Items.ContainsKey(l_ControlName) Then
+            Dim oItemControl As ToolStripItem = ts_NotePad.Items.Item(l_ControlName)
             oItemControl.ToolTipText = p_tooltiptext
         End If
     End Sub
@@ -555,11 +555,11 @@ Public Class VSNotePad
     End Sub
 
     Private Sub f_Position_Composants()
-        Dim p_Left, p_Width As Integer
+        Dim l_Left, l_Width As Integer
         ' These values are only meaningful after f_Init_ScaleFactor has run, which OnPaint does
         ' first.
-        p_Left = CInt(_BoxLeft * _XScaleFactor)
-        p_Width = CInt(_BoxWidth * _XScaleFactor)
+        l_Left = CInt(_BoxLeft * _XScaleFactor)
+        l_Width = CInt(_BoxWidth * _XScaleFactor)
 
         With pan_Box
             .Top = 0
@@ -569,20 +569,20 @@ Public Class VSNotePad
                 ' right-aligned with width BoxWidth. With Width 545 and BoxWidth 100 it gets Left
                 ' 445 and Width 100.
                 If _BoxLeft > -1 Then
-                    .Left = p_Left
+                    .Left = l_Left
                 Else
                     .Left = 0
                 End If
-                .Width = Me.Width - p_Left
+                .Width = Me.Width - l_Left
             Else
                 If _BoxLeft > -1 Then
-                    .Left = p_Left
+                    .Left = l_Left
                 Else
-                    .Left = Me.Width - p_Width
+                    .Left = Me.Width - l_Width
                 End If
                 ' The width is capped so that a fixed left edge does not push the box past the
                 ' right side. With BoxLeft 500, Width 545 and BoxWidth 100, the width is 45.
-                .Width = Math.Min(p_Width, Me.Width - p_Left)
+                .Width = Math.Min(l_Width, Me.Width - l_Left)
             End If
         End With
     End Sub

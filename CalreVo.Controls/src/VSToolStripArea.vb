@@ -62,19 +62,19 @@ Public Class VSToolStripArea
     ''' parent's layout of area 0 and its mouse hit test read it.
     ''' </summary>
     Public Sub Draw(ByVal g As Graphics, ByVal p_ItemSize As Size)
-        Dim IS1 As Size
+        Dim l_ImageSize As Size
         If _Image Is Nothing Then
             ' Without an image, the placeholder is a square of the item height minus 2 (height
             ' 22 gives 20x20), outlined in black below.
-            IS1 = New Size(p_ItemSize.Height - 2, p_ItemSize.Height - 2)
+            l_ImageSize = New Size(p_ItemSize.Height - 2, p_ItemSize.Height - 2)
         Else
-            IS1 = Me._Image.Size
+            l_ImageSize = Me._Image.Size
         End If
 
-        _ImageBounds.X = p_ItemSize.Width - IS1.Width - 4
-        _ImageBounds.Y = (p_ItemSize.Height - IS1.Height) \ 2
-        _ImageBounds.Width = IS1.Width
-        _ImageBounds.Height = IS1.Height
+        _ImageBounds.X = p_ItemSize.Width - l_ImageSize.Width - 4
+        _ImageBounds.Y = (p_ItemSize.Height - l_ImageSize.Height) \ 2
+        _ImageBounds.Width = l_ImageSize.Width
+        _ImageBounds.Height = l_ImageSize.Height
         ' The text width comes from the parent's widest text, so both areas get the same text
         ' box. For example, image X 80 and max width 40 give text X 33 and width 44.
         _TextBounds.X = _ImageBounds.X - Me._Parent.MaxTextWidth - 7

@@ -61,11 +61,11 @@ Public Class VSToolStripAreaMenuItem : Inherits ToolStripMenuItem
         ' Reset on each paint so the maxima follow the current texts and font.
         _MaxTextWidth = 0
         _MaxTextHeight = 0
-        Dim s1 As Drawing.SizeF
+        Dim l_TextSize As Drawing.SizeF
         For i As Integer = 0 To _Area.GetUpperBound(0)
-            s1 = pe.Graphics.MeasureString(_Area(i).Text, Me.Font)
-            _MaxTextWidth = CInt(Math.Max(_MaxTextWidth, s1.Width))
-            _MaxTextHeight = CInt(Math.Max(_MaxTextHeight, s1.Height))
+            l_TextSize = pe.Graphics.MeasureString(_Area(i).Text, Me.Font)
+            _MaxTextWidth = CInt(Math.Max(_MaxTextWidth, l_TextSize.Width))
+            _MaxTextHeight = CInt(Math.Max(_MaxTextHeight, l_TextSize.Height))
         Next
 
         ' Area 1 is drawn first at full width, because area 0 is laid out in the space left of

@@ -282,31 +282,31 @@ Partial Public Class VsFlagsCheckBoxes
 
     Private Sub f_SetButtonsBounds()
         ' Every box gets the same scaled width: BoxWidth 100 at a factor of 1.25 gives 125 pixels.
-        Dim w As Integer = CInt(_BoxWidth * _XScaleFactor)
+        Dim l_Width As Integer = CInt(_BoxWidth * _XScaleFactor)
         If Not _MultiLigne Then
             ' Single row: the position comes from TabIndex alone, so enumeration order does not
             ' matter. Every child is cast to VSCheckBox here.
             For Each l_vsCB As VSCheckBox In Me.Controls
-                l_vsCB.Location = New Point(_BoxLeft + w * l_vsCB.TabIndex, CInt(2))
-                l_vsCB.Size = New Size(w, CInt(20))
+                l_vsCB.Location = New Point(_BoxLeft + l_Width * l_vsCB.TabIndex, 2)
+                l_vsCB.Size = New Size(l_Width, 20)
             Next
         Else
             Dim l_ColumnIndex As Integer = 0
-            Dim li As Integer = 0
+            Dim l_RowIndex As Integer = 0
             ' Walks the boxes in TabIndex order. A new row starts once a box is NombreColonnes
             ' past the first box of the current row.
             For Each l_vsCB As VSCheckBox In _tabChecks.Values
-                Dim l As Point = New Point(_BoxLeft + w * (l_vsCB.TabIndex - l_ColumnIndex), CInt(2 + 22 * _YScaleFactor * li))
+                Dim l_Location As Point = New Point(_BoxLeft + l_Width * (l_vsCB.TabIndex - l_ColumnIndex), CInt(2 + 22 * _YScaleFactor * l_RowIndex))
                 ' With NombreColonnes 3, TabIndex 0 to 2 fill row 0, 3 starts row 1 at column 0,
                 ' and 6 starts row 2. Each row sits 22 scaled pixels below the previous one.
                 If (l_vsCB.TabIndex - _NbColonnes) >= l_ColumnIndex Then
                     'Go to nex line
                     l_ColumnIndex = l_vsCB.TabIndex
-                    li += 1
-                    l = New Point(_BoxLeft + w * (l_vsCB.TabIndex - l_ColumnIndex), CInt(2 + 22 * _YScaleFactor * li))
+                    l_RowIndex += 1
+                    l_Location = New Point(_BoxLeft + l_Width * (l_vsCB.TabIndex - l_ColumnIndex), CInt(2 + 22 * _YScaleFactor * l_RowIndex))
                 End If
-                l_vsCB.Location = l
-                l_vsCB.Size = New Size(w, CInt(20))
+                l_vsCB.Location = l_Location
+                l_vsCB.Size = New Size(l_Width, 20)
             Next
         End If
 
