@@ -263,7 +263,7 @@ Partial Public Class VsFlagsCheckBoxes
         ' The label fills the area left of the boxes, with a fixed 22-pixel height that is not
         ' scaled. The underline lands at y = 21.
         l_LabelRect.Width = _BoxLeft
-        l_LabelRect.Height = CInt(22)
+        l_LabelRect.Height = 22
         _LabelFormat.Alignment = _LabelAlignment
 
         g.DrawString(_LabelText, _LabelFont, l_BrushToUse, l_LabelRect, _LabelFormat)

@@ -411,7 +411,7 @@ Public Class frm_DetailConfiguration
     ''' </summary>
     Private Function Controler_Configuration() As Boolean
 
-        If DirectCast(cbo_ListeLogiciel.SelectedItem, cboItem).Valeur = -1 Then
+        If DirectCast(cbo_ListeLogiciel.SelectedItem, cboItem).Valeur = Enumerations.e_Logiciels.Aucun Then
             MsgBox(_oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0101", "Le logiciel doit être renseigné."), MsgBoxStyle.Critical, _oBag.Localisation.GetText(e_IdClasse.frm_DetailConfiguration, "_#0127", "Contrôle de la configuration"))
             Return (False)
         End If
