@@ -168,19 +168,19 @@ Public Class VSComboBox
         ' compared with the working area. For example, with a 1920x1040 working area, a button at
         ' screen (1800, 500) and a 300x200 form, X becomes 1620 and Y stays 500.
         Dim BtnRect As Rectangle = Me.RectangleToScreen(BtnBounds)
-        Dim ScreenSize As Rectangle = Screen.FromRectangle(BtnRect).WorkingArea
+        Dim WorkingArea As Rectangle = Screen.FromRectangle(BtnRect).WorkingArea
         Dim PopUpLoc As Point
 
         ' Left du controle
-        If BtnRect.Left + FormSize.Width > ScreenSize.Right Then
-            PopUpLoc.X = ScreenSize.Right - FormSize.Width
+        If BtnRect.Left + FormSize.Width > WorkingArea.Right Then
+            PopUpLoc.X = WorkingArea.Right - FormSize.Width
         Else
             PopUpLoc.X = BtnRect.Left
         End If
 
         ' Top du controle
-        If BtnRect.Top + FormSize.Height > ScreenSize.Bottom Then
-            PopUpLoc.Y = ScreenSize.Bottom - FormSize.Height
+        If BtnRect.Top + FormSize.Height > WorkingArea.Bottom Then
+            PopUpLoc.Y = WorkingArea.Bottom - FormSize.Height
         Else
             PopUpLoc.Y = BtnRect.Top
         End If
