@@ -64,6 +64,11 @@ Public Class frm_Main
     ''' Reads the configurations again from their files and shows them with the journal.
     ''' </summary>
     Private Sub f_Rafraichir()
+        ' Mono's DataGrid keeps the numbers of its selected rows when it gets a new, shorter DataSource,
+        ' and throws at the next click: refreshing the old one first clears its selection.
+        For Each grd As DataGrid In {grd_Configurations, grd_Journal}
+            If grd.DataSource IsNot Nothing Then CType(grd.BindingContext(grd.DataSource), CurrencyManager).Refresh()
+        Next
         _oBag.Configurations = New claCollectionConfiguration
         grd_Configurations.DataSource = _oBag.Configurations.Filtre_Active(False)
         _dvJournal = New DataView(_oBag.Journal.Journal.Tables("Evenements"), "", "DateHeure DESC", DataViewRowState.CurrentRows)
